@@ -1,0 +1,61 @@
+Imports System.IO
+
+''' <summary>
+''' Registers a component DLL from the program's own folder for COM use and paints the dialog
+''' background. On load the form gets a white-to-steel-blue gradient bitmap. The Register button
+''' checks the .NET 2.0 framework folder under the Windows directory and the DLL, then runs that
+''' framework's Regasm with /codebase and reports the result in lbl_Reg.
+''' </summary>
+Public Class RegisterCOM
+    Private Sub btn_Close_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Close.Click
+        Me.Close()
+    End Sub
+
+    Private Sub btn_Register_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Register.Click
+        Dim sys32Path As String = ""
+        Dim dllPath As String = ""
+        ' windir gives the Windows folder, and each nested check appends one more path level.
+        sys32Path = Environment.GetEnvironmentVariable("windir")
+
+        If Directory.Exists(sys32Path & "\Microsoft.NET") Then
+            If Directory.Exists(sys32Path & "\Microsoft.NET\Framework") Then
+                If Directory.Exists(sys32Path & "\Microsoft.NET\Framework\v2.0.50727") Then
+                    If File.Exists(Application.StartupPath & "\WebESecureBar.dll") Then
+                        ' sys32Path is reused to hold the full command line, with both paths
+                        ' quoted so spaces survive.
+                        sys32Path = """" & sys32Path & "\Microsoft.NET\Framework\v2.0.50727\Regasm.exe"" """ & Application.StartupPath & "\WebESecureBar.dll"" /codebase"
+                        Me.PictureBox1.Visible = True
+                        Try
+                            ' Wait True blocks the form until Regasm exits, and only an exception
+                            ' from Shell selects the failure text.
+                            Shell(sys32Path, AppWinStyle.Hide, True)
+                            Me.lbl_Reg.Text = "Registration process completed sucessfully."
+                        Catch ex As Exception
+                            Me.lbl_Reg.Text = "Fail to Register Components."
+                        End Try
+                    Else
+                        MsgBox("Unable to find required DLL files.")
+                    End If
+                Else
+                    MsgBox("Unable to find Framework directory.")
+                End If
+            End If
+        End If
+    End Sub
+
+    Private Sub RegisterCOM_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' At 270 degrees the gradient runs upward, putting white at the bottom and steel blue at
+        ' the top.
+        Me.DrawFormBackGround(Me, Color.White, Color.SteelBlue, 270)
+    End Sub
+
+    Public Sub DrawFormBackGround(ByRef FRM As System.Windows.Forms.Form, ByVal Color1 As Color, ByVal Color2 As Color, ByVal Angle As Integer)
+        ' The bitmap uses the form's outer size at load and is painted only once.
+        Dim btm As Drawing.Bitmap = New Drawing.Bitmap(FRM.Width, FRM.Height)
+        Dim rect As Drawing.Rectangle = New Drawing.Rectangle(0, 0, FRM.Width, FRM.Height)
+        Dim BackgroundBrush As Drawing.Drawing2D.LinearGradientBrush = New Drawing2D.LinearGradientBrush(rect, Color1, Color2, Angle)
+        Dim pGraphics As Drawing.Graphics = System.Drawing.Graphics.FromImage(btm)
+        pGraphics.FillRectangle(BackgroundBrush, rect)
+        FRM.BackgroundImage = btm
+    End Sub
+End Class

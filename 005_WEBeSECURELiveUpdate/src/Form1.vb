@@ -1,0 +1,360 @@
+Imports System.ComponentModel
+Imports System.IO.Path
+Imports System.Threading.Thread
+Imports System.Text
+Imports ICSharpCode.SharpZipLib.Zip
+Imports System.Xml
+Public Class Form1
+    Dim x As Integer = 0
+    Dim Success As Boolean = False
+    Dim RN, TN As String
+    Dim TL As New  System.Threading.Thread(AddressOf LiveUpdateNow)
+    Dim ProcessCommandThread As New Threading.Thread(AddressOf ProcessCommands)
+    Dim Glb_Total_Size As Long = 1
+    Dim Glb_Downloaded_Size As Long = 1
+    Dim DnStart As Boolean = False
+    Public Sub DrawPictureBoxBackGround(ByRef PIC As PictureBox, ByVal Color1 As Color, ByVal Color2 As System.Drawing.Color, ByVal Angle As Integer)
+        Dim PicHeight As Integer = CInt(PIC.Height / 2)
+        Dim b1 As New Bitmap(PIC.Width, PIC.Height)
+        Dim Brush1 As New  System.Drawing.Drawing2D.LinearGradientBrush(New Rectangle(0, 0, PIC.Width, PicHeight), Color2, Color1, Angle)
+        Dim g1 As Graphics = Graphics.FromImage(b1)
+        Dim Brush2 As New  System.Drawing.Drawing2D.LinearGradientBrush(New Rectangle(0, PicHeight, PIC.Width, PicHeight), Color1, Color2, Angle)
+        Dim g2 As Graphics = Graphics.FromImage(b1)
+        g1.FillRectangle(Brush1, New Rectangle(0, 0, PIC.Width, PicHeight))
+        g2.FillRectangle(Brush2, New Rectangle(0, PicHeight, PIC.Width, PicHeight))
+        PIC.BackgroundImage = b1
+    End Sub
+
+    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Me.DrawPictureBoxBackGround(PictureBox1, Color.FromArgb(149, 187, 244), Color.FromArgb(0, 64, 128), 90)
+        mdl_DownloadPath = GetProgramPath()
+        DetectDestination()
+        If System.IO.File.Exists(mdl_DownloadPath & "/temp/WEBeSECURE.zip") Then
+            System.IO.File.Delete(mdl_DownloadPath & "/temp/WEBeSECURE.zip")
+        End If
+        If Destination = "NET" Then
+            Glb_Total_Size = GetURIsize(DestinationPath & "/LiveUpdate/WEBeSECURE.zip")
+        Else
+            Try
+                Glb_Total_Size = New System.IO.FileInfo(DestinationPath & "/LiveUpdate/WEBeSECURE.zip").Length
+                Success = True
+            Catch
+                Success = False
+            End Try
+        End If
+        If Glb_Total_Size > 1000 Then
+            Dim ArrProcessName() As Process = Process.GetProcessesByName("IEXPLORE")
+            If ArrProcessName.Length > 0 Then
+                MsgBox("Please close all Open Internet Explorer Windows and Folder Windows before continue !", MsgBoxStyle.Information, "WEB-e-SECURE Live Update !")
+                For Each p As Process In ArrProcessName
+                    p.Kill()
+                Next
+            End If
+
+            lbl_DownloadingFrom.Text = "Downloading from WebServer : www.liveupdate-server.example"
+            PictureBox1.Visible = True
+            PictureBox3.Visible = True
+            Label1.Visible = True
+            lbl_Percent.Visible = True
+            txt_Report.AppendText("Scannning Program Path...." & vbCrLf)
+            lbl_Caption.Text = "Scannning Program Path...."
+            txt_Report.AppendText(mdl_DownloadPath & vbCrLf & vbCrLf)
+            lbl_Caption.Text = mdl_DownloadPath
+            ProcessCommandThread.Start()
+            DnStart = True
+        Else
+            PictureBox1.Visible = False
+            PictureBox3.Visible = False
+            Label1.Visible = False
+            lbl_Percent.Visible = False
+            txt_Report.AppendText("Updates are not available at this time !" & vbCrLf)
+            txt_Report.AppendText("Please try later !")
+            lbl_Caption.Text = "Updates are not available at this time !"
+        End If
+    End Sub
+
+    Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
+        If Success = True Then
+            If DnStart = True Then
+                PictureBox1.Width = Int(400 * (Glb_Downloaded_Size / Glb_Total_Size))
+                lbl_Percent.Text = Int(100 * (Glb_Downloaded_Size / Glb_Total_Size)) & "% Complete..."
+                Me.Text = Int(100 * (Glb_Downloaded_Size / Glb_Total_Size)) & "% - WEB-e-SECURE Live Update! Rev. No. " & RN & "." & TN
+            End If
+            If Glb_Total_Size = Glb_Downloaded_Size Then
+                Timer1.Enabled = False
+            End If
+        End If
+    End Sub
+
+
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        ProcessCommandThread.Abort()
+        ProcessCommandThread = Nothing
+    End Sub
+
+    Private Sub LiveUpdateNow()
+        CL.DownloadFile("http://www.liveupdate-server.example/LiveUpdate/WEBeSECURE.zip", mdl_DownloadPath & "/WebeSECURELive.zip")
+        CL = Nothing
+        lbl_Caption.Text = "Download Complete !!"
+        Unzip(mdl_DownloadPath & "/WebeSECURELive.zip", mdl_DownloadPath, "WEBeSECURE.exe")
+        ZipUnzip.WebUnZip(mdl_DownloadPath & "/WebeSECURELive.zip", mdl_DownloadPath)
+        TL.Abort()
+    End Sub
+
+    Private Sub ProcessCommands()
+        If System.IO.Directory.Exists(mdl_DownloadPath & "/temp") = False Then
+            System.IO.Directory.CreateDirectory(mdl_DownloadPath & "/temp")
+        End If
+        txt_Report.AppendText("Downloading the List Of Updates.." & vbCrLf)
+        lbl_Caption.Text = "Downloading the List Of Updates.."
+        Try
+            CL.DownloadFile(DestinationPath & "/LiveUpdate/WEBeSECURELiveUpdate.xml", mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml")
+        Catch
+            txt_Report.AppendText("Error Connencting Server..." & vbCrLf)
+            lbl_Caption.Text = "Error Connencting Server..."
+        End Try
+
+        If System.IO.File.Exists(mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml") Then
+            Dim xmldoc As New XmlDocument
+            Dim xmlnode As XmlNodeList
+            Dim xmlnode1, xmlnode2 As XmlNode
+            Dim ind As Integer
+            xmldoc.Load(mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml")
+            RN = xmldoc.SelectSingleNode("LiveUpdate/RevNo").InnerText
+            TN = xmldoc.SelectSingleNode("LiveUpdate/Token").InnerText
+            Me.Text = "WEB-e-SECURE Live Update! Rev. No. " & RN & "." & TN
+            txt_Report.AppendText(vbCrLf & vbCrLf & "Downloading Updates.." & vbCrLf)
+            lbl_Caption.Text = "Downloading Updates.."
+            CL.DownloadFile(DestinationPath & "/LiveUpdate/WEBeSECURE.zip", mdl_DownloadPath & "/temp/WEBeSECURE.zip")
+            CL = Nothing
+            txt_Report.AppendText(vbCrLf & "Downloading Complete ! " & vbCrLf)
+            lbl_Caption.Text = "Downloading Complete ! "
+            xmlnode = xmldoc.SelectNodes("LiveUpdate/Updates/CreateFolder/FolderPath")
+            txt_Report.AppendText("Creating Folders.." & vbCrLf & vbCrLf)
+            lbl_Caption.Text = "Creating Folders.."
+
+            For ind = 0 To xmlnode.Count - 1
+                If System.IO.Directory.Exists(mdl_DownloadPath & xmlnode(ind).InnerText) = False Then
+                    txt_Report.AppendText(mdl_DownloadPath & xmlnode(ind).InnerText & vbCrLf)
+                    lbl_Caption.Text = mdl_DownloadPath & xmlnode(ind).InnerText
+                    System.IO.Directory.CreateDirectory(mdl_DownloadPath & xmlnode(ind).InnerText)
+                End If
+            Next
+
+            xmlnode = Nothing
+            xmlnode = xmldoc.SelectNodes("LiveUpdate/Updates/LocalCopy")
+            txt_Report.AppendText(vbCrLf & "Taking BackUp Of Previous Files.." & vbCrLf)
+            lbl_Caption.Text = "Taking BackUp Of Previous Files.."
+            For ind = 0 To xmlnode.Count - 1
+                xmlnode2 = xmlnode.Item(ind).SelectSingleNode("FilePath")
+                xmlnode1 = xmlnode.Item(ind).SelectSingleNode("FileName")
+                Try
+                    txt_Report.AppendText(vbCrLf & mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText & vbCrLf)
+                    lbl_Caption.Text = mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText
+                    System.IO.File.Copy(mdl_DownloadPath & "\" & xmlnode1.InnerText, mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText, True)
+                Catch Ex As Exception
+                End Try
+            Next
+
+            txt_Report.AppendText(vbCrLf & vbCrLf & "Installing New Files .. " & vbCrLf)
+            lbl_Caption.Text = "Updating Files .. "
+            xmlnode = xmldoc.SelectNodes("LiveUpdate/Updates/CopyFiles")
+            For ind = 0 To xmlnode.Count - 1
+                xmlnode2 = xmlnode.Item(ind).SelectSingleNode("FilePath")
+                xmlnode1 = xmlnode.Item(ind).SelectSingleNode("FileName")
+                Try
+                    txt_Report.AppendText(vbCrLf & mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText & vbCrLf)
+                    lbl_Caption.Text = "Updating File  " & mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText
+                    Unzip(mdl_DownloadPath & "\temp\WEBeSECURE.zip", mdl_DownloadPath & "\" & xmlnode2.InnerText, xmlnode1.InnerText)
+                Catch
+                End Try
+            Next
+            xmlnode = xmldoc.SelectNodes("LiveUpdate/Updates/RegAsm")
+            Dim ReCMD As String = ""
+            Dim Kmd As String = ""
+            ReCMD = System.Environment.GetEnvironmentVariable("windir")
+            For ind = 0 To xmlnode.Count - 1
+                xmlnode2 = xmlnode.Item(ind).SelectSingleNode("FilePath")
+                xmlnode1 = xmlnode.Item(ind).SelectSingleNode("FileName")
+                Try
+                    txt_Report.AppendText(vbCrLf & "Registering " & mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText & vbCrLf)
+                    lbl_Caption.Text = "Registering File  " & mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText
+                    Kmd = ReCMD & "\Microsoft.NET\Framework\v2.0.50727\Regasm.exe """ & mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText & """ /codebase"
+                    Kmd = Kmd.Replace("\\", "\")
+                    Try
+                        Shell(Kmd, AppWinStyle.Hide, True)
+                    Catch ex As Exception
+                    End Try
+                Catch
+                End Try
+            Next
+            xmlnode = xmldoc.SelectNodes("LiveUpdate/Updates/RunProcess")
+            Kmd = ""
+            For ind = 0 To xmlnode.Count - 1
+                xmlnode1 = xmlnode.Item(ind).SelectSingleNode("Process")
+                If xmlnode1.InnerText.Trim.Length > 0 Then
+                    xmlnode2 = xmlnode.Item(ind).SelectSingleNode("FilePath")
+                    Dim xmlnode3 As XmlNode = xmlnode.Item(ind).SelectSingleNode("FileName")
+                    Dim xmlnode4 As XmlNode = xmlnode.Item(ind).SelectSingleNode("Param")
+                    Kmd = xmlnode1.InnerText & " " & mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode3.InnerText & " " & xmlnode4.InnerText
+                    Kmd = Kmd.Replace("\\", "\")
+                    Try
+                        txt_Report.AppendText(vbCrLf & "Executing " & Kmd)
+                        lbl_Caption.Text = "Executing " & Kmd
+                        Dim p As New Process
+                        p.StartInfo.FileName = xmlnode1.InnerText
+                        Kmd = mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode3.InnerText & " " & xmlnode4.InnerText
+                        Kmd = Kmd.Replace("\\", "\")
+                        p.StartInfo.Arguments = Kmd
+                        p.Start()
+                    Catch
+                    End Try
+                End If
+            Next
+            xmlnode = xmldoc.SelectNodes("LiveUpdate/Updates/Run")
+            Kmd = ""
+            For ind = 0 To xmlnode.Count - 1
+                xmlnode1 = xmlnode.Item(ind).SelectSingleNode("FileName")
+                If xmlnode1.InnerText.Trim.Length > 0 Then
+                    xmlnode2 = xmlnode.Item(ind).SelectSingleNode("FilePath")
+                    Dim xmlnode3 As XmlNode = xmlnode.Item(ind).SelectSingleNode("Param")
+                    Kmd = mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText & " " & xmlnode3.InnerText
+                    Kmd = Kmd.Replace("\\", "\")
+                    Try
+                        txt_Report.AppendText(vbCrLf & "Executing " & Kmd)
+                        lbl_Caption.Text = "Executing " & Kmd
+                        Dim p As New Process
+                        Kmd = mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText
+                        Kmd = Kmd.Replace("\\", "\")
+                        p.StartInfo.FileName = Kmd
+                        p.StartInfo.Arguments = xmlnode3.InnerText
+                        p.Start()
+                    Catch
+                    End Try
+                End If
+            Next
+            txt_Report.AppendText(vbCrLf & "Update Complete !")
+            lbl_Caption.Text = "Update Complete !"
+            Try
+                Shell("""" & mdl_DownloadPath & "\Web-e-Secure.exe""", AppWinStyle.NormalFocus, False)
+            Catch
+
+            End Try
+            Me.Close()
+        End If
+    End Sub
+    Private Function GetFileHeaders(ByVal URL As String) As Array
+        Dim hReq As System.Net.HttpWebRequest
+        Dim hRes As System.Net.HttpWebResponse = Nothing
+        Dim WebEx As System.Net.WebException = Nothing
+        Try
+            hReq = System.Net.WebRequest.Create(URL)
+            hRes = hReq.GetResponse
+            Success = True
+        Catch ex As System.Net.WebException
+            lbl_Caption.Text = "Error Connecting Server !"
+            txt_Report.AppendText("Error Connecting Server !")
+            Success = False
+            WebEx = ex
+        End Try
+        Dim Result(3) As Object
+        Result(0) = Success
+        Result(1) = hRes
+        Result(2) = WebEx
+        Return Result
+    End Function
+
+    Private Function GetURIsize(ByVal URIstr As String) As Long
+        Dim arr As Array = GetFileHeaders(URIstr)
+
+        If Success = False Then
+            Return 0
+        ElseIf Not arr(0) Then
+            Dim msg As String = CStr(arr(2).Message)
+            Dim i1 As Integer = InStr(CStr(arr(2).message), "(") + 1
+            Dim i2 As Integer = InStr(CStr(arr(2).message), ")")
+
+            Dim x As Integer = Mid$(msg, i1, i2 - (InStr(arr(2).message, "(") + 1))
+            Select Case x
+                Case 400
+                    MsgBox("The Server retutned an error 400, Bad Request")
+                Case 401
+                    MsgBox("The Server retutned an error 401, Unauthorized")
+                Case 402
+                    MsgBox("The Server retutned an error 402, Payment Required")
+                Case 403
+                    MsgBox("The Server retutned an error 403, Forbidden")
+                Case 404
+                    MsgBox("The Server retutned an error 404, Not Found")
+                Case 500
+                    MsgBox("The Server retutned an error 500, Internal Server Error")
+                Case 501
+                    MsgBox("The Server retutned an error 501, Not Implimented")
+                Case 502
+                    MsgBox("The Server retutned an error 502, Server Overloaded")
+                Case 503
+                    MsgBox("The Server retutned an error 503, Server Timeout")
+            End Select
+        ElseIf arr(1).ContentLength < 0 Then
+            MsgBox("The URL entered does not appear to lead to a downloadable file," & vbCrLf & "Please check the URL and try again.", MsgBoxStyle.Information, " Invalid URL")
+        Else
+            Return arr(1).ContentLength
+        End If
+    End Function
+
+    Private Function GetCurrentFileSize(ByVal FilePath As String) As Long
+        Dim TFile As New System.IO.FileInfo(FilePath)
+        If TFile.Exists = False Then
+            Return 0
+        Else
+            Return TFile.Length()
+        End If
+    End Function
+
+    Private Sub Tmr_DownFile_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Tmr_DownFile.Tick
+        Glb_Downloaded_Size = GetCurrentFileSize(mdl_DownloadPath & "/temp/WEBeSECURE.zip")
+        If DnStart = True Then
+            Label1.Text = Glb_Downloaded_Size & " Bytes Downloaded"
+        End If
+    End Sub
+
+    Private Sub Form1_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
+        Try
+            ProcessCommandThread.Abort()
+            ProcessCommandThread = Nothing
+        Catch
+
+        End Try
+    End Sub
+    Public Sub Unzip(ByVal ZipFile As String, ByVal UnzipToFolder As String, ByVal Extract_File As String)
+        Dim s As New ICSharpCode.SharpZipLib.Zip.ZipInputStream(System.IO.File.OpenRead(ZipFile))
+        Dim theEntry As ICSharpCode.SharpZipLib.Zip.ZipEntry
+        Do
+            theEntry = s.GetNextEntry()
+            If theEntry.Name = Extract_File Then
+                Exit Do
+            End If
+        Loop
+        Dim size As Integer = theEntry.Size
+        Dim data(2048) As Byte
+        If System.IO.File.Exists(System.IO.Path.Combine(UnzipToFolder, System.IO.Path.GetFileName(theEntry.Name))) = True Then
+            IO.File.Delete(System.IO.Path.Combine(UnzipToFolder, System.IO.Path.GetFileName(theEntry.Name)))
+        End If
+        Dim streamWriter As IO.FileStream = New IO.FileStream(System.IO.Path.Combine(UnzipToFolder, System.IO.Path.GetFileName(theEntry.Name)), IO.FileMode.Create)
+        Dim binaryWriter As IO.BinaryWriter = New IO.BinaryWriter(streamWriter, System.Text.Encoding.ASCII)
+        Do While size > 0
+            size = s.Read(data, 0, data.Length)
+            binaryWriter.Write(data, 0, size)
+        Loop
+        s.Close()
+        binaryWriter.Close()
+        streamWriter.Close()
+    End Sub
+
+    Private Sub txt_Report_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txt_Report.TextChanged
+        If txt_Report.Text.Length > 0 Then
+            txt_Report.SelectionStart = txt_Report.Text.Length - 2
+            txt_Report.SelectionLength = 1
+        End If
+    End Sub
+End Class
