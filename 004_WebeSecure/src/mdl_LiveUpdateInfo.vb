@@ -23,7 +23,7 @@ Module mdl_LiveUpdateInfo
     End Function
     Public Function IsInternetAvailable() As Boolean
         Try
-            CL.DownloadFile("http://www.lansavia.com/LiveUpdate/WEBeSECURELiveUpdate.xml", mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml")
+            CL.DownloadFile(My.Settings.LiveUpdateServer & "/LiveUpdate/WEBeSECURELiveUpdate.xml", mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml")
             Return True
         Catch
             Return False
@@ -33,7 +33,7 @@ Module mdl_LiveUpdateInfo
         IfCurrentVersionIsOld = False
         mdl_DownloadPath = GetProgramPath()
         Try
-            CL.DownloadFile("http://www.lansavia.com/LiveUpdate/WEBeSECURELiveUpdate.xml", mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml")
+            CL.DownloadFile(My.Settings.LiveUpdateServer & "/LiveUpdate/WEBeSECURELiveUpdate.xml", mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml")
 
         Catch
             IfCurrentVersionIsOld = False
@@ -69,7 +69,7 @@ Module mdl_LiveUpdateInfo
             End If
         End If
         Try
-            CL.DownloadFile("http://www.lansavia.com/LiveUpdate/WEBeSECURELiveUpdate.xml", mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml")
+            CL.DownloadFile(My.Settings.LiveUpdateServer & "/LiveUpdate/WEBeSECURELiveUpdate.xml", mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml")
 
         Catch
         End Try

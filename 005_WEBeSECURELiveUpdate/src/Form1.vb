@@ -51,7 +51,7 @@ Public Class Form1
                 Next
             End If
 
-            lbl_DownloadingFrom.Text = "Downloading from WebServer : www.liveupdate-server.example"
+            lbl_DownloadingFrom.Text = "Downloading from WebServer : " & DestinationPath
             PictureBox1.Visible = True
             PictureBox3.Visible = True
             Label1.Visible = True
@@ -93,7 +93,7 @@ Public Class Form1
     End Sub
 
     Private Sub LiveUpdateNow()
-        CL.DownloadFile("http://www.liveupdate-server.example/LiveUpdate/WEBeSECURE.zip", mdl_DownloadPath & "/WebeSECURELive.zip")
+        CL.DownloadFile(My.Settings.LiveUpdateServer & "/LiveUpdate/WEBeSECURE.zip", mdl_DownloadPath & "/WebeSECURELive.zip")
         CL = Nothing
         lbl_Caption.Text = "Download Complete !!"
         Unzip(mdl_DownloadPath & "/WebeSECURELive.zip", mdl_DownloadPath, "WEBeSECURE.exe")
