@@ -524,6 +524,7 @@ NextSchedule:
         ' which gives "C:\Documents and Settings".
         Dim Str = Strings.Left(Environment.GetFolderPath(Environment.SpecialFolder.System), 2) + "\Documents and Settings"
         Dim dcDrive As New System.IO.DirectoryInfo(Str)
+        If Not dcDrive.Exists Then Exit Sub
         Dim dirs As System.IO.DirectoryInfo() = dcDrive.GetDirectories()
         Dim I As Integer
         For I = 0 To dirs.Length - 1
