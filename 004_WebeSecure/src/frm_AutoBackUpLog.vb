@@ -73,10 +73,8 @@ Public Class frm_AutoBackUpLog
             ' Setting SelectedIndex raises SelectedIndexChanged, which already calls
             ' LoadLogHistory, so the list is built more than once during Load.
             Me.Cmb_Month.SelectedIndex = (Now.Month - 1)
-            ' Only 2007 and 2008 exist in the year list. In any other year the index is -1, which
-            ' leaves the year blank, and GetSelectedMonthYearVal then yields just the month (for
-            ' example 3).
-            Me.Cmb_Year.SelectedIndex = IIf(Now.Year = 2007, 0, IIf(Now.Year = 2008, 1, -1))
+            ' The current year is added to the year list and selected.
+            Me.Cmb_Year.SelectedIndex = Me.Cmb_Year.Items.Add(CStr(Now.Year))
         Catch ex As Exception
             ' Ignore Errors ! Might be due to further months !
         End Try

@@ -127,7 +127,7 @@ Public Class frm_HideDrives
     Private Sub LoadMask()
         Dim MaxDrive As Integer = 0
         Dim RegKey As Microsoft.Win32.RegistryKey
-        RegKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Policies\Explorer", True)
+        RegKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Policies\Explorer")
         ' NoDrives holds the same bitmask that MakeDriveMask builds. A missing value reads as 0,
         ' which leaves every row unticked.
         MaxDrive = RegKey.GetValue("NoDrives", 0) 'Returns 0 if not found
@@ -219,7 +219,7 @@ Public Class frm_HideDrives
         DriveMask = MakeDriveMask(SelectedDrives)
 
         Dim RegKey As Microsoft.Win32.RegistryKey
-        RegKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("Software\Microsoft\Windows\CurrentVersion\Policies\Explorer", True)
+        RegKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Policies\Explorer")
 
         ' NoDrives hides the drives in Explorer and NoViewOnDrive blocks opening them, and both
         ' take the same mask. A zero mask removes both values instead of storing 0. A missing

@@ -192,7 +192,7 @@ Public Class frm_Register1
     ' The button stays off while the keys are checked against the registration ID shown in
     ' txt_RegKey.
     btn_Generate.Enabled = False
-    If RegKeyStatus(CDKey, ActKEY, txt_RegKey.Text) Then
+    If New RegToken.RegToken().RegKeyStatus(CDKey, ActKEY, txt_RegKey.Text) Then
       ' Old entries go first, so the token ends up with a single CDKey and a single ActKEY object.
       DeleteKEYS() 'Delete Old CD-KEY n Act-KEY
       CDKey = CODEC.EncryptString(CDKey)

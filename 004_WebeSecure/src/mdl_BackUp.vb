@@ -724,4 +724,25 @@ NextSchedule:
 
     End Function
 
+    ''' <summary>
+    ''' A backup is over-aged while the age filter is on and it was made more than Global_BackupAge
+    ''' days ago, and over-sized while the size filter is on and it holds more than
+    ''' Global_BackupFolderSize MB.
+    ''' </summary>
+    Public Function IsBackupFolderOverAged(ByVal FolderPath As String) As Boolean
+        Return IsBackupAge AndAlso Directory.GetCreationTime(FolderPath).AddDays(Global_BackupAge) < Now
+    End Function
+
+    Public Function IsBackupFolderOverSized(ByVal FolderPath As String) As Boolean
+        Return IsBackupSize AndAlso GetDirectorySize(FolderPath) > Global_BackupFolderSize * 1048576L
+    End Function
+
+    Public Function IsBackupFileOverAged(ByVal FilePath As String) As Boolean
+        Return IsBackupAge AndAlso File.GetCreationTime(FilePath).AddDays(Global_BackupAge) < Now
+    End Function
+
+    Public Function IsBackupFileOverSized(ByVal FilePath As String) As Boolean
+        Return IsBackupSize AndAlso GetFileSize(FilePath) > Global_BackupFolderSize * 1048576L
+    End Function
+
 End Module

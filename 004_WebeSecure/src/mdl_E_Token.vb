@@ -8,6 +8,7 @@ Module mdl_E_Token
     Public TokenPresent As Boolean
     Public Slot_No As Int32
     Public RegisteredTokenFound As Boolean = False
+    Public CurrentENCkey As String = ""
     Public Sub TokenInit()
         ET.InitToken()
     End Sub
@@ -115,7 +116,7 @@ Module mdl_E_Token
 
         Next
         If CDKey.Length > 0 And ActKEY.Length > 0 And Serial.Length > 0 Then
-            Return RegKeyStatus(CDKey, ActKEY, Serial)
+            Return New RegToken.RegToken().RegKeyStatus(CDKey, ActKEY, Serial)
         Else
             Return False
         End If
