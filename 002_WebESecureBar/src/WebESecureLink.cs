@@ -269,6 +269,14 @@ namespace WebESecureBar
                     return true;
                 }
             }
+            if (File.Exists(webEsecurePath + "\\Meta\\Data\\Ign" + TokenSerial))
+            {
+                XmlDocument IgnDoc = new XmlDocument();
+                IgnDoc.LoadXml(RegToken.CODEC.EncRead(webEsecurePath + "\\Meta\\Data\\Ign" + TokenSerial, TokenSerial));
+                foreach (XmlNode node in IgnDoc.SelectNodes("Token" + TokenSerial + "/Login/Domain"))
+                    if (node.InnerText.Length > 0 && thisURL.IndexOf(node.InnerText.ToLower()) >= 0)
+                        return true;
+            }
             return ret;
         }
 

@@ -284,21 +284,18 @@ namespace WebESecureBar
 				{
 					ListViewItem item1;
 					WebESecureLink.loginElement le;
-					// Tag fields have each & replaced by &amp;, while the item text uses the raw
-					// Account text. A Login node missing any of these children makes
-					// SelectSingleNode return null, and reading InnerText then throws.
-					le.accountName = loginnodes.Item(i).SelectSingleNode("Account").InnerText.Replace("&","&amp;");
+					// A Login node missing any of these children makes SelectSingleNode return
+					// null, and reading InnerText then throws.
+					le.accountName = loginnodes.Item(i).SelectSingleNode("Account").InnerText;
 
-					le.password = loginnodes.Item(i).SelectSingleNode("Password").InnerText.Replace("&","&amp;");
-					le.siteUrl = loginnodes.Item(i).SelectSingleNode("Url").InnerText.Replace("&","&amp;");
-					le.domainName = loginnodes.Item(i).SelectSingleNode("Domain").InnerText.Replace("&","&amp;");
-					le.userName = loginnodes.Item(i).SelectSingleNode("UserName").InnerText.Replace("&","&amp;");
-					le.userNameField = loginnodes.Item(i).SelectSingleNode("UserNameField").InnerText.Replace("&","&amp;");
-					le.passwordField = loginnodes.Item(i).SelectSingleNode("PasswordField").InnerText.Replace("&","&amp;");
-					le.submitField = loginnodes.Item(i).SelectSingleNode("SubmitField").InnerText.Replace("&","&amp;");
+					le.password = loginnodes.Item(i).SelectSingleNode("Password").InnerText;
+					le.siteUrl = loginnodes.Item(i).SelectSingleNode("Url").InnerText;
+					le.domainName = loginnodes.Item(i).SelectSingleNode("Domain").InnerText;
+					le.userName = loginnodes.Item(i).SelectSingleNode("UserName").InnerText;
+					le.userNameField = loginnodes.Item(i).SelectSingleNode("UserNameField").InnerText;
+					le.passwordField = loginnodes.Item(i).SelectSingleNode("PasswordField").InnerText;
+					le.submitField = loginnodes.Item(i).SelectSingleNode("SubmitField").InnerText;
 					le.IsInToken = false;
-					// Serial is stored unescaped because deleteAccount and doMove compare it with
-					// the raw Serial text to find the node.
 					le.Serial = loginnodes.Item(i).SelectSingleNode("Serial").InnerText;
 
 					item1 = lvw_System.Items.Add(loginnodes.Item(i).SelectSingleNode("Account").InnerText);
@@ -346,15 +343,15 @@ namespace WebESecureBar
 					ListViewItem item1;
 					WebESecureLink.loginElement le;
 					
-					le.accountName = loginnodes.Item(i).SelectSingleNode("Account").InnerText.Replace("&","&amp;");
+					le.accountName = loginnodes.Item(i).SelectSingleNode("Account").InnerText;
 
-					le.password = loginnodes.Item(i).SelectSingleNode("Password").InnerText.Replace("&","&amp;");
-					le.siteUrl = loginnodes.Item(i).SelectSingleNode("Url").InnerText.Replace("&","&amp;");
-					le.domainName = loginnodes.Item(i).SelectSingleNode("Domain").InnerText.Replace("&","&amp;");
-					le.userName = loginnodes.Item(i).SelectSingleNode("UserName").InnerText.Replace("&","&amp;");
-					le.userNameField = loginnodes.Item(i).SelectSingleNode("UserNameField").InnerText.Replace("&","&amp;");
-					le.passwordField = loginnodes.Item(i).SelectSingleNode("PasswordField").InnerText.Replace("&","&amp;");
-					le.submitField = loginnodes.Item(i).SelectSingleNode("SubmitField").InnerText.Replace("&","&amp;");
+					le.password = loginnodes.Item(i).SelectSingleNode("Password").InnerText;
+					le.siteUrl = loginnodes.Item(i).SelectSingleNode("Url").InnerText;
+					le.domainName = loginnodes.Item(i).SelectSingleNode("Domain").InnerText;
+					le.userName = loginnodes.Item(i).SelectSingleNode("UserName").InnerText;
+					le.userNameField = loginnodes.Item(i).SelectSingleNode("UserNameField").InnerText;
+					le.passwordField = loginnodes.Item(i).SelectSingleNode("PasswordField").InnerText;
+					le.submitField = loginnodes.Item(i).SelectSingleNode("SubmitField").InnerText;
 					le.IsInToken = true;
 					le.Serial = loginnodes.Item(i).SelectSingleNode("Serial").InnerText;
 
