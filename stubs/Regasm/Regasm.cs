@@ -17,7 +17,7 @@ static class Regasm
         }
         try
         {
-            Assembly asm = Assembly.LoadFrom(path);
+            Assembly asm = Assembly.LoadFrom(path.Replace('\\', System.IO.Path.DirectorySeparatorChar));
             var visible = asm.GetCustomAttribute<ComVisibleAttribute>();
             bool assemblyVisible = visible == null || visible.Value;
             foreach (Type t in asm.GetTypes())
