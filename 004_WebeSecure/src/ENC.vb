@@ -63,10 +63,7 @@ Public Class ENC
     End Function 'GetShortPathName
 
     Public Shared Function GetLongPathName(ByVal strPath As String, Optional ByVal enumDirectoryPathLength As DirectoryPathLength = DirectoryPathLength.WindowsXP) As String
-        Dim intLength As Integer
-        Dim objStringBuilder As New System.Text.StringBuilder(enumDirectoryPathLength)
-        intLength = GetLongPathName(strPath, objStringBuilder, enumDirectoryPathLength)
-        Return objStringBuilder.ToString
+        Return IO.Path.GetFullPath(strPath)
     End Function 'GetLongPathName
 
     Sub AssociateFileExtension(ByRef Extension As String, ByRef PathToExecute As String, ByRef ApplicationName As String)

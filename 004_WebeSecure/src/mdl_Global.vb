@@ -15,9 +15,7 @@ Module mdl_Global
 #Region "CapsLock Check"
     Public Function CapsLockOn() As Boolean
 
-        Dim iKeyState As Integer = GetKeyState(&H14)
-
-        Return (iKeyState = 1 Or iKeyState = -127 Or iKeyState = -128)
+        Return Control.IsKeyLocked(Keys.CapsLock)
 
     End Function
 
@@ -211,7 +209,7 @@ Module mdl_Global
                                 Exit Sub
                             End If
                             ENC.DecryptTheFile(Tuhins(0), False)
-                            RemoveEncFile(objbin.Name, Tuhins(0))
+                            RemoveEncFile(Left(objbin.Name, objbin.Name.Length - 4), Left(Tuhins(0), Tuhins(0).Length - 4))
                             DoRefresh()
 
                         Case "encfolder"

@@ -1,0 +1,79 @@
+''' <summary>
+''' The shell verbs, started as the shell starts the program, behind the licence check: the token
+''' is inserted and logged in, and the login key is saved.
+''' </summary>
+Public Class EncryptionTests
+    Implements IDisposable
+
+    Private ReadOnly TokenDir As String = InsertToken()
+    Private ReadOnly Work As String = Path.Combine(Path.GetTempPath(), "wes-" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(Work)
+        LoginOK = True
+        RegisteredTokenFound = True
+        SaveLoginKey(CODEC.EncryptLoginPass("ActKey01"))
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        RemoveToken(TokenDir)
+        Directory.Delete(Work, True)
+    End Sub
+
+    Private Shared Function Data() As String
+        Return File.ReadAllText(Application.StartupPath & "/Meta/Data.xml")
+    End Function
+
+    <Fact>
+    Public Sub EncFileThenDecFileGivesBackTheFileAndItsEntry()
+        Dim FileName As String = Path.Combine(Work, "note.txt")
+        Dim Bytes As Byte() = Text.Encoding.UTF8.GetBytes("A note that must come back the same.")
+        File.WriteAllBytes(FileName, Bytes)
+
+        Main({FileName, "EncFile"})
+        Assert.False(File.Exists(FileName))
+        Assert.NotEqual(Bytes, File.ReadAllBytes(FileName & ".wes"))
+        Assert.Contains("<File>note.txt</File>", Data())
+        Assert.Contains("<Path>" & FileName & "</Path>", Data())
+
+        Main({FileName & ".wes", "DecFile"})
+        Assert.Equal(Bytes, File.ReadAllBytes(FileName))
+        Assert.False(File.Exists(FileName & ".wes"))
+        Assert.DoesNotContain(FileName, Data())
+    End Sub
+
+    <Fact>
+    Public Sub EncFolderThenDecFolderGivesBackItsFilesAndItsEntry()
+        Dim Folder As String = Path.Combine(Work, "docs")
+        Directory.CreateDirectory(Path.Combine(Folder, "sub"))
+        File.WriteAllText(Path.Combine(Folder, "a.txt"), "first")
+        File.WriteAllText(Path.Combine(Folder, "sub", "b.txt"), "second, in a subfolder")
+
+        Main({Folder, "EncFolder"})
+        Assert.False(File.Exists(Path.Combine(Folder, "a.txt")))
+        Assert.True(File.Exists(Path.Combine(Folder, "sub", "b.txt.wes")))
+        Assert.Contains("<Folder>docs</Folder>", Data())
+        Assert.Contains("<Path>" & Folder & "</Path>", Data())
+
+        Main({Folder, "DecFolder"})
+        Assert.Equal("first", File.ReadAllText(Path.Combine(Folder, "a.txt")))
+        Assert.Equal("second, in a subfolder", File.ReadAllText(Path.Combine(Folder, "sub", "b.txt")))
+        Assert.Empty(Directory.GetFiles(Folder, "*.wes", SearchOption.AllDirectories))
+        Assert.DoesNotContain(Folder, Data())
+    End Sub
+
+    <Fact>
+    Public Sub AWrongLoginKeyFailsTheDecryptionAndKeepsTheWes()
+        Dim FileName As String = Path.Combine(Work, "secret.txt")
+        File.WriteAllText(FileName, "Only the right e-Token opens this.")
+        ENC.EncryptTheFile(FileName)
+        SaveLoginKey(CODEC.EncryptLoginPass("OtherKey"))
+
+        Dim Done As Boolean = True
+        Dim Messages As List(Of String) = Answering(Sub() Done = ENC.DecryptTheFile(FileName & ".wes"))
+        Assert.False(Done)
+        Assert.StartsWith("Decrption failed", Messages.Single())
+        Assert.True(File.Exists(FileName & ".wes"))
+        Assert.False(File.Exists(FileName))
+    End Sub
+End Class
