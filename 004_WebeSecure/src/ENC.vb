@@ -303,7 +303,7 @@ Public Class ENC
             Dim ProcessBuffer(4096) As Byte
 
             Dim bytesRead As Integer
-            Dim bytesProcessed As Long = 8
+            Dim bytesProcessed As Long = 0
             Dim fileLength As Long = inFile.Length
             Dim fileLength2 As Long = inFile.Length
             Dim DES As New System.Security.Cryptography.DESCryptoServiceProvider()

@@ -27,7 +27,7 @@ Public Class EncryptionTests
     <Fact>
     Public Sub EncFileThenDecFileGivesBackTheFileAndItsEntry()
         Dim FileName As String = Path.Combine(Work, "note.txt")
-        Dim Bytes As Byte() = Text.Encoding.UTF8.GetBytes("A note that must come back the same.")
+        Dim Bytes As Byte() = Enumerable.Range(0, 3 * 4096 + 5).Select(Function(I) CByte(I Mod 251)).ToArray()
         File.WriteAllBytes(FileName, Bytes)
 
         Main({FileName, "EncFile"})
