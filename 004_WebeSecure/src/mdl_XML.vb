@@ -311,7 +311,7 @@ Module mdl_XML
             srrWrite.WriteLine("<AutoBackUpHistory>")
             srrWrite.WriteLine("</AutoBackUpHistory>")
             srrWrite.Close()
-        Else
+        End If
             Dim XMLDoc As New XmlDocument
             XMLDoc.Load(Application.StartupPath & "\Log\AutoBackUpLog" & GetCurrentMonthYearVal() & ".xml")
             Dim XMLNodeList As XmlNodeList
@@ -329,7 +329,6 @@ Module mdl_XML
             System.Security.SecurityElement.Escape(DestPath) & "</BackPath><IsFolder>" & IsFolder.ToString & "</IsFolder><DateVal>" & DateVal.ToString & "</DateVal><TimeVal>" & TimeVal.ToString & "</TimeVal></History>"
             ' Saving rewrites the entire file, not just the new entry.
             XMLDoc.Save(Application.StartupPath & "\Log\AutoBackUpLog" & GetCurrentMonthYearVal() & ".xml")
-        End If
     End Sub
     ''' <summary>
     ''' Creates each missing folder or settings file with its default value and leaves existing ones

@@ -13,7 +13,7 @@ Public Class BackupTests
         File.WriteAllText(Path.Combine(Source, "a.txt"), "first")
         File.WriteAllText(Path.Combine(Source, "sub", "b.txt"), "second")
         SecureLOG.InitLog()
-        If Not File.Exists(LogFile) Then File.WriteAllText(LogFile, "<AutoBackUpHistory></AutoBackUpHistory>")
+        File.Delete(LogFile)
         NotifyIconX1 = New NotifyIcon
         NotifyIconBusy = New NotifyIcon
         NotifyIconNormal = New NotifyIcon
