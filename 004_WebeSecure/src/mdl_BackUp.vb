@@ -677,7 +677,7 @@ NextSchedule:
             ' " 0/ 0".
             Dim FileEntries() As String = Directory.GetFiles(Application.StartupPath & "\Log", "*.xml")
             For Each FileEntry As String In FileEntries
-                Dim Str As String = Strings.Right(FileEntry, Len(FileEntry) - InStrRev(FileEntry, "\"))
+                Dim Str As String = Path.GetFileName(FileEntry)
                 ' Only files whose name starts with "autobackuplog" (13 characters, any case) are
                 ' read; a file that fails to load throws to the caller.
                 If Strings.Left(Str, 13).ToLower = "autobackuplog" And Strings.Right(Str, 4).ToLower = ".xml" Then

@@ -56,30 +56,25 @@ Public Class BackupTests
     End Sub
 
     <Fact>
-    Public Sub OverAgeAndOverSizeFollowTheirFiltersAndLimits()
-        Dim OldFile As String = Path.Combine(Source, "a.txt")
-        Dim Old As Date = Now.AddDays(-10)
-        File.SetCreationTime(OldFile, Old) : File.SetLastWriteTime(OldFile, Old)
-        Directory.SetCreationTime(Source, Old) : Directory.SetLastWriteTime(Source, Old)
+    Public Sub TheAlertCountsBackupsOverTheAgeAndSizeLimits()
+        Dim Copy As String = Path.Combine(Work, "copy"), Zipped As String = Path.Combine(Work, "zipped.zip")
+        TakeBackUp(Source, Copy)
+        IsAutoBackUpZip = True
+        TakeBackUp(Source, Path.Combine(Work, "zipped"))
         Global_BackupAge = 5
         Global_BackupFolderSize = 1
+        File.WriteAllBytes(Path.Combine(Copy, "big.bin"), New Byte(1048576) {})
+        Dim Old As Date = Now.AddDays(-10)
+        Directory.SetCreationTime(Copy, Old) : Directory.SetLastWriteTime(Copy, Old)
+        File.SetCreationTime(Zipped, Old) : File.SetLastWriteTime(Zipped, Old)
 
-        Assert.False(IsBackupFolderOverAged(Source))
-        Assert.False(IsBackupFileOverAged(OldFile))
+        Assert.Equal(" 0/ 0", GetLogAlertString())
         IsBackupAge = True
-        Assert.True(IsBackupFolderOverAged(Source))
-        Assert.True(IsBackupFileOverAged(OldFile))
-        Assert.False(IsBackupFolderOverAged(Path.Combine(Source, "sub")))
-        Global_BackupAge = 15
-        Assert.False(IsBackupFileOverAged(OldFile))
-
-        File.WriteAllBytes(Path.Combine(Source, "big.bin"), New Byte(1048576) {})
-        Assert.False(IsBackupFolderOverSized(Source))
         IsBackupSize = True
-        Assert.True(IsBackupFolderOverSized(Source))
-        Assert.True(IsBackupFileOverSized(Path.Combine(Source, "big.bin")))
-        Assert.False(IsBackupFolderOverSized(Path.Combine(Source, "sub")))
-        Assert.False(IsBackupFileOverSized(OldFile))
+        Assert.Equal(" 2/ 1", GetLogAlertString())
+        Global_BackupAge = 15
+        Global_BackupFolderSize = 2
+        Assert.Equal(" 0/ 0", GetLogAlertString())
     End Sub
 
     <Fact>
