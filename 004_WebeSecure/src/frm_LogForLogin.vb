@@ -45,6 +45,9 @@ Public Class frm_LogForLogin
     ''' </summary>
     Private Sub frm_LogForLogin_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         DrawFormBackGround(Me, Color.SteelBlue, Color.White, 90)
+        ' Before the first login neither log exists yet; appending nothing creates an empty one.
+        File.AppendAllText(Application.StartupPath & "\Log\LoginFail.txt", "")
+        File.AppendAllText(Application.StartupPath & "\Log\LoginOK.txt", "")
 
         Dim objSR_fail As StreamReader = New StreamReader(Application.StartupPath & "\Log\LoginFail.txt")
         txt_UnSuccess.Text = objSR_fail.ReadToEnd

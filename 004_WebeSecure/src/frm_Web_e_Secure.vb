@@ -194,7 +194,9 @@ Public Class frm_Web_e_Secure
     End Sub
 
     Private Sub mnu_RegisterToolbar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_RegisterToolbar.Click
-        Shell("""" & Application.StartupPath & "\RegisterCOM.exe""", AppWinStyle.NormalFocus, False)
+        ' Started by the platform's own path form, with which the runtime finds the program's
+        ' config and assemblies beside it.
+        Shell("""" & IO.Path.Combine(Application.StartupPath, "RegisterCOM.exe") & """", AppWinStyle.NormalFocus, False)
     End Sub
 
     ''' <summary>
@@ -203,7 +205,7 @@ Public Class frm_Web_e_Secure
     ''' </summary>
     Private Sub mnu_LiveUpdate_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_LiveUpdate.Click
         If IfCurrentVersionIsOld() Then
-            Shell("""" & Application.StartupPath & "\WEBeSECURELiveUpdate.exe""", AppWinStyle.NormalFocus, False)
+            Shell("""" & IO.Path.Combine(Application.StartupPath, "WEBeSECURELiveUpdate.exe") & """", AppWinStyle.NormalFocus, False)
             mnu_Exit.PerformClick()
         Else
             MsgBox("WEB-e-SECURE is up to date !", MsgBoxStyle.Information, "Live Update")
