@@ -124,7 +124,8 @@ Public Class frm_AutoBackUpLog
                     ' DateVal is read as yyyyMMdd and shown as dd/MM/yyyy: "20080315" gives "15" &
                     ' "/" & "03" & "/" & "2008" = "15/03/2008".
                     lvwitem.SubItems.Add(Microsoft.VisualBasic.Right(xmlnod.Item(I).SelectSingleNode("DateVal").InnerXml, 2) & "/" & Mid(xmlnod.Item(I).SelectSingleNode("DateVal").InnerXml, 5, 2) & "/" & Microsoft.VisualBasic.Left(xmlnod.Item(I).SelectSingleNode("DateVal").InnerXml, 4))
-                    lvwitem.SubItems.Add(TimeConvert(xmlnod.Item(I).SelectSingleNode("TimeVal").InnerXml))
+                    ' TimeVal is hour*100+minute, so 03:20 is stored as 320; TimeConvert reads four digits.
+                    lvwitem.SubItems.Add(TimeConvert(Format(Val(xmlnod.Item(I).SelectSingleNode("TimeVal").InnerXml), "0000")))
                     ' The node text is converted to Boolean here. "True" and "False" convert, and
                     ' any other text throws into the row's Catch.
                     If xmlnod.Item(I).SelectSingleNode("IsFolder").InnerXml Then
