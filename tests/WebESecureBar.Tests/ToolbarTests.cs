@@ -16,7 +16,7 @@ namespace WebESecureBar.Tests
         }
 
         [Fact]
-        public void SubmittedLoginIsSavedOnComputerAndOnToken()
+        public void SubmittedLoginIsSavedOnComputerOrTokenOrItsSiteExcluded()
         {
             using (Bar bar = new Bar())
             {
@@ -28,6 +28,13 @@ namespace WebESecureBar.Tests
                 Assert.Equal(Color.DarkBlue, bar.Profile("Mail").ForeColor);
                 Assert.Equal(Color.Red, bar.Profile("Mail on token").ForeColor);
                 Assert.Equal("alice", ((WebESecureLink.loginElement)bar.Profile("Mail").Tag).userName);
+                Ui.Run(() => bar.Navigate("login.html"));
+                Ui.Run(() => bar.Submit("carol", "c4r0l999"), ("frm_LoginCreator", f => Fill(f, "Never", "rdo_Never")));
+                bool offered = false;
+                Ui.Run(() => bar.Navigate("login.html"));
+                Ui.Run(() => bar.Submit("dave", "d4ve9999"), ("frm_LoginCreator", f => { offered = true; f.Close(); }));
+                Assert.False(offered);
+                Assert.Null(bar.Profile("Never"));
             }
         }
 
