@@ -9,7 +9,8 @@ Public Class Form1
     Dim Success As Boolean = False
     Dim RN, TN As String
     Dim TL As New  System.Threading.Thread(AddressOf LiveUpdateNow)
-    Dim ProcessCommandThread As New Threading.Thread(AddressOf ProcessCommands)
+    ' The commands write to the form's controls, so the thread hands them to the form's own thread.
+    Dim ProcessCommandThread As New Threading.Thread(Sub() Me.BeginInvoke(New MethodInvoker(AddressOf ProcessCommands)))
     Dim Glb_Total_Size As Long = 1
     Dim Glb_Downloaded_Size As Long = 1
     Dim DnStart As Boolean = False
