@@ -194,9 +194,7 @@ Public Class frm_Web_e_Secure
     End Sub
 
     Private Sub mnu_RegisterToolbar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_RegisterToolbar.Click
-        ' Started by the platform's own path form, with which the runtime finds the program's
-        ' config and assemblies beside it.
-        Shell("""" & IO.Path.Combine(Application.StartupPath, "RegisterCOM.exe") & """", AppWinStyle.NormalFocus, False)
+        RegisterCOM()
     End Sub
 
     ''' <summary>
