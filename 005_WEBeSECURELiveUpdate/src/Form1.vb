@@ -237,7 +237,7 @@ Public Class Form1
             txt_Report.AppendText(vbCrLf & "Update Complete !")
             lbl_Caption.Text = "Update Complete !"
             Try
-                Shell("""" & mdl_DownloadPath & "\Web-e-Secure.exe""", AppWinStyle.NormalFocus, False)
+                Shell("""" & mdl_DownloadPath & "/Web-e-Secure.exe""", AppWinStyle.NormalFocus, False)
             Catch
 
             End Try
