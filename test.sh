@@ -4,7 +4,7 @@ set -u
 cd "$(dirname "$0")"
 need=()
 command -v mono >/dev/null 2>&1 && command -v mcs >/dev/null 2>&1 || need+=(mono-devel)
-command -v xvfb-run >/dev/null 2>&1 || need+=(xvfb xauth)
+command -v Xvfb >/dev/null 2>&1 || need+=(xvfb)
 if [ ${#need[@]} -gt 0 ]; then
   apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq "${need[@]}" >/dev/null || exit 1
 fi
