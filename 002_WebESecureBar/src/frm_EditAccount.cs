@@ -210,18 +210,7 @@ namespace WebESecureBar
 			if (le.IsInToken)
 			{
 				WebESecureLink.ET.GetTokenInfo(WebESecureLink.Slot_No);
-				int count = WebESecureLink.ET.GetPublicObjectCount();
-				for (int i = 0; i <= count - 1; i++)
-				{
-					if (WebESecureLink.ET.Get_KeyLabelByIndex(i, false) == "ERUCES-e-BEW")
-					{
-						tokenIndex = i;
-						break;
-					}
-				}
-				if (tokenIndex < 0)
-					return;
-				xmlDoc.LoadXml(RegToken.CODEC.DecryptString(WebESecureLink.ET.Get_KeyValueByIndex(tokenIndex, false), WebESecureLink.TokenSerial));
+				WebESecureLink.GetMaxRowNoInToken(ref xmlDoc, ref tokenIndex);
 			}
 			else
 			{
