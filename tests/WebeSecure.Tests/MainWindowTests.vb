@@ -20,8 +20,9 @@ Public Class MainWindowTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If Window IsNot Nothing Then Window.Dispose()
-        ' The start records the test folder as the program path; the program's own is put back.
-        Microsoft.Win32.Registry.CurrentUser.CreateSubKey("WEB-e-SECURE").SetValue("ApplicationPath", ProgramPath)
+        ' The start records the test folder as the program path; the program's own is put back, or none where there was none.
+        Dim Key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("WEB-e-SECURE")
+        If ProgramPath Is Nothing Then Key.DeleteValue("ApplicationPath", False) Else Key.SetValue("ApplicationPath", ProgramPath)
         RemoveToken(TokenDir)
         ' The start loaded the flags from the files; the other tests expect the module defaults.
         IsAutoBackUp = False : IsAutoBackUpZip = False
