@@ -16,9 +16,9 @@ Public Class Frm_DeletedPath
                 Dim Nodes As XmlNodeList = XD.SelectNodes("Schedules/Schedule/Path")
                 Dim i As Integer = 0
                 For i = 0 To Nodes.Count - 1
-                    ' Directory.Exists is also false for a path naming a file or an empty path, so
-                    ' those are listed too.
-                    If System.IO.Directory.Exists(Nodes.Item(i).InnerText) = False Then
+                    ' A path is listed only when neither a folder nor a file stands there; an
+                    ' empty path is listed too.
+                    If System.IO.Directory.Exists(Nodes.Item(i).InnerText) = False AndAlso System.IO.File.Exists(Nodes.Item(i).InnerText) = False Then
                         Me.LVW_PathList.Items.Add(Nodes.Item(i).InnerText)
                     End If
                 Next

@@ -17,6 +17,9 @@ Public Class frm_Web_e_Secure
     Private SettingsLoaded As Boolean = False
 
     Private Sub frm_Web_e_Secure_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        ' The running version, which the tray text, LoadReg and the update check read.
+        Glb_Pub_RevNo = My.Application.Info.Version.Major
+        Glb_Pub_TokenNo = My.Application.Info.Version.Minor
         NotifyIconX1 = NotifyIcon1
         NotifyIconNormal = NotifyIcon2
         NotifyIconBusy = NotifyIcon3

@@ -251,11 +251,10 @@ Module mdl_BasicFunctions
                                     XD2.Load(Application.StartupPath & "\Config\PendingSchedule.xml")
                                     Nodes2 = XD2.SelectNodes("Schedules")
                                     ' Path and BackPath are copied as InnerXml, so any entity
-                                    ' escaping survives the splice. OnDay is Now.Date turned into
-                                    ' text by the culture's conversion. TakePendingBackup reads it
-                                    ' back as two-digit day, separator, two-digit month,
-                                    ' separator, four-digit year.
-                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & Nodes.Item(Idx).SelectSingleNode("Path").InnerXml & "</Path><BackPath>" & Nodes.Item(Idx).SelectSingleNode("BackPath").InnerXml & "</BackPath><OnDay>" & Now.Date & "</OnDay><OnTime>" & Nodes1.Item(Time).InnerXml & "</OnTime></Schedule>"
+                                    ' escaping survives the splice. OnDay is today as two-digit
+                                    ' day, separator, two-digit month, separator, four-digit year,
+                                    ' whatever the culture, as TakePendingBackup reads it back.
+                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & Nodes.Item(Idx).SelectSingleNode("Path").InnerXml & "</Path><BackPath>" & Nodes.Item(Idx).SelectSingleNode("BackPath").InnerXml & "</BackPath><OnDay>" & Now.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture) & "</OnDay><OnTime>" & Nodes1.Item(Time).InnerXml & "</OnTime></Schedule>"
                                     XD2.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
                                 End If
                                 Flag = Flag + 1
@@ -274,7 +273,7 @@ Module mdl_BasicFunctions
                                         Dim Nodes2 As XmlNodeList
                                         XD2.Load(Application.StartupPath & "\Config\PendingSchedule.xml")
                                         Nodes2 = XD2.SelectNodes("Schedules")
-                                        Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & Nodes.Item(Idx).SelectSingleNode("Path").InnerXml & "</Path><BackPath>" & Nodes.Item(Idx).SelectSingleNode("BackPath").InnerXml & "</BackPath><OnDay>" & Now.Date & "</OnDay><OnTime>" & Nodes1.Item(Time).InnerXml & "</OnTime></Schedule>"
+                                        Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & Nodes.Item(Idx).SelectSingleNode("Path").InnerXml & "</Path><BackPath>" & Nodes.Item(Idx).SelectSingleNode("BackPath").InnerXml & "</BackPath><OnDay>" & Now.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture) & "</OnDay><OnTime>" & Nodes1.Item(Time).InnerXml & "</OnTime></Schedule>"
                                         XD2.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
                                     End If
                                     Flag = Flag + 1
@@ -295,7 +294,7 @@ Module mdl_BasicFunctions
                                         Dim Nodes2 As XmlNodeList
                                         XD2.Load(Application.StartupPath & "\Config\PendingSchedule.xml")
                                         Nodes2 = XD2.SelectNodes("Schedules")
-                                        Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & Nodes.Item(Idx).SelectSingleNode("Path").InnerXml & "</Path><BackPath>" & Nodes.Item(Idx).SelectSingleNode("BackPath").InnerXml & "</BackPath><OnDay>" & Now.Date & "</OnDay><OnTime>" & Nodes1.Item(Time).InnerXml & "</OnTime></Schedule>"
+                                        Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & Nodes.Item(Idx).SelectSingleNode("Path").InnerXml & "</Path><BackPath>" & Nodes.Item(Idx).SelectSingleNode("BackPath").InnerXml & "</BackPath><OnDay>" & Now.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture) & "</OnDay><OnTime>" & Nodes1.Item(Time).InnerXml & "</OnTime></Schedule>"
                                         XD2.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
                                     End If
                                     Flag = Flag + 1
@@ -335,7 +334,7 @@ Module mdl_BasicFunctions
                                     ' The address-book entry keeps the user's Application Data
                                     ' path. TakePendingBackup recognises it by the ending Path1,
                                     ' not by this full path.
-                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Application Data\Microsoft\Address Book" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Windows Address Book BackUp" & "</BackPath><OnDay>" & Now.Date & "</OnDay><OnTime>05:00 PM</OnTime></Schedule>"
+                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Application Data\Microsoft\Address Book" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Windows Address Book BackUp" & "</BackPath><OnDay>" & Now.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture) & "</OnDay><OnTime>05:00 PM</OnTime></Schedule>"
                                     XD2.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
                                     Flag = Flag + 1
                                 End If
@@ -346,7 +345,7 @@ Module mdl_BasicFunctions
                                 If Nodes3.InnerText = "1" Then
                                     PendingScheduleRowNo = GetLastRowNo("PendingSchedule")
                                     Nodes2 = XD2.SelectNodes("Schedules")
-                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Identities\" & CurrentUser & "\Microsoft\Outlook Express" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Outlook Express BackUp" & "</BackPath><OnDay>" & Now.Date & "</OnDay><OnTime>05:05 PM</OnTime></Schedule>"
+                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Identities\" & CurrentUser & "\Microsoft\Outlook Express" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Outlook Express BackUp" & "</BackPath><OnDay>" & Now.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture) & "</OnDay><OnTime>05:05 PM</OnTime></Schedule>"
                                     XD2.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
                                     Flag = Flag + 1
                                 End If
@@ -357,7 +356,7 @@ Module mdl_BasicFunctions
                                 If Nodes3.InnerText = "1" Then
                                     PendingScheduleRowNo = GetLastRowNo("PendingSchedule")
                                     Nodes2 = XD2.SelectNodes("Schedules")
-                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Microsoft\Outlook" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Microsoft Outlook BackUp" & "</BackPath><OnDay>" & Now.Date & "</OnDay><OnTime>05:10 PM</OnTime></Schedule>"
+                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Microsoft\Outlook" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Microsoft Outlook BackUp" & "</BackPath><OnDay>" & Now.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture) & "</OnDay><OnTime>05:10 PM</OnTime></Schedule>"
                                     XD2.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
                                     Flag = Flag + 1
                                 End If
@@ -376,7 +375,7 @@ Module mdl_BasicFunctions
                                 If Nodes3.InnerText = "1" Then
                                     PendingScheduleRowNo = GetLastRowNo("PendingSchedule")
                                     Nodes2 = XD2.SelectNodes("Schedules")
-                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Identities\" & CurrentUser & "\Microsoft\Outlook Express" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Outlook Express BackUp" & "</BackPath><OnDay>" & Now.Date & "</OnDay><OnTime>05:05 PM</OnTime></Schedule>"
+                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Identities\" & CurrentUser & "\Microsoft\Outlook Express" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Outlook Express BackUp" & "</BackPath><OnDay>" & Now.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture) & "</OnDay><OnTime>05:05 PM</OnTime></Schedule>"
                                     XD2.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
                                     Flag = Flag + 1
                                 End If
@@ -387,7 +386,7 @@ Module mdl_BasicFunctions
                                 If Nodes3.InnerText = "1" Then
                                     PendingScheduleRowNo = GetLastRowNo("PendingSchedule")
                                     Nodes2 = XD2.SelectNodes("Schedules")
-                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Microsoft\Outlook" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Microsoft Outlook BackUp" & "</BackPath><OnDay>" & Now.Date & "</OnDay><OnTime>05:10 PM</OnTime></Schedule>"
+                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Microsoft\Outlook" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Microsoft Outlook BackUp" & "</BackPath><OnDay>" & Now.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture) & "</OnDay><OnTime>05:10 PM</OnTime></Schedule>"
                                     XD2.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
                                     Flag = Flag + 1
                                 End If
@@ -406,7 +405,7 @@ Module mdl_BasicFunctions
                                 If Nodes3.InnerText = "1" Then
                                     PendingScheduleRowNo = GetLastRowNo("PendingSchedule")
                                     Nodes2 = XD2.SelectNodes("Schedules")
-                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Microsoft\Outlook" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Microsoft Outlook BackUp" & "</BackPath><OnDay>" & Now.Date & "</OnDay><OnTime>05:10 PM</OnTime></Schedule>"
+                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Microsoft\Outlook" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Microsoft Outlook BackUp" & "</BackPath><OnDay>" & Now.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture) & "</OnDay><OnTime>05:10 PM</OnTime></Schedule>"
                                     XD2.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
                                     Flag = Flag + 1
                                 End If
@@ -470,9 +469,12 @@ Module mdl_BasicFunctions
                     ScheduleTime = Nodes6.Item(i).SelectSingleNode("OnTime").InnerXml
                     ' PM times are turned into 24-hour form by rewriting the first two characters.
                     ' "05:10 PM" becomes 17 & ":10 PM" = "17:10 PM", and "12:30 PM" becomes "12:30
-                    ' PM". Only the first five characters are read afterwards.
+                    ' PM"; "12:30 AM" becomes "00:30 AM". Only the first five characters are read
+                    ' afterwards.
                     If Microsoft.VisualBasic.Right(ScheduleTime, 2) = "PM" Then
                         ScheduleTime = (Val(Microsoft.VisualBasic.Left(ScheduleTime, 2)) Mod 12) + 12 & Mid(ScheduleTime, 3)
+                    ElseIf Microsoft.VisualBasic.Left(ScheduleTime, 2) = "12" Then
+                        ScheduleTime = "00" & Mid(ScheduleTime, 3)
                     End If
                     ' The date is read by position: year from the last four characters, month from
                     ' characters 4–5, day from the first two. Hour and minute come from the

@@ -7,6 +7,7 @@ Public Class BackupTests
     Private ReadOnly Work As String = Path.Combine(Path.GetTempPath(), "backup-" & Guid.NewGuid().ToString("N"))
     Private ReadOnly Source As String = Path.Combine(Work, "src")
     Private ReadOnly LogFile As String = Application.StartupPath & "/Log/AutoBackUpLog" & GetCurrentMonthYearVal() & ".xml"
+    Private ReadOnly ConfigDir As String = Application.StartupPath & "/Config"
 
     Public Sub New()
         Directory.CreateDirectory(Path.Combine(Source, "sub"))
@@ -23,6 +24,7 @@ Public Class BackupTests
         IsAutoBackUpZip = False
         IsBackupAge = False
         IsBackupSize = False
+        If Directory.Exists(ConfigDir) Then Directory.Delete(ConfigDir, True)
         Directory.Delete(Work, True)
     End Sub
 
@@ -75,6 +77,48 @@ Public Class BackupTests
         Global_BackupAge = 15
         Global_BackupFolderSize = 2
         Assert.Equal(" 0/ 0", GetLogAlertString())
+    End Sub
+
+    ''' <summary>
+    ''' Starts an empty Config folder whose Config.xml holds a Daily schedule of each path, at one time.
+    ''' </summary>
+    Private Sub WriteSchedules(ByVal Backups As String, ByVal Clock As String, ByVal ParamArray Paths() As String)
+        If Directory.Exists(ConfigDir) Then Directory.Delete(ConfigDir, True)
+        Directory.CreateDirectory(ConfigDir)
+        File.WriteAllText(ConfigDir & "/Config.xml", "<Schedules>" & String.Concat(Paths.Select(Function(P, N) "<Schedule><No>" & N + 1 & "</No><Type>Daily</Type><Path>" & P & "</Path><BackPath>" & Backups & "</BackPath><Times><TimeVal>" & Clock & "</TimeVal></Times></Schedule>")) & "</Schedules>")
+    End Sub
+
+    <Fact>
+    Public Sub AQueuedScheduleWhoseMinuteHasPassedIsCaughtUp()
+        Dim Backups As String = Path.Combine(Work, "backups")
+        Directory.CreateDirectory(Backups)
+        If Now.Hour = 0 AndAlso Now.Minute = 0 Then Threading.Thread.Sleep((61 - Now.Second) * 1000)
+        WriteSchedules(Backups, Now.ToString("hh:mm tt", Globalization.CultureInfo.InvariantCulture), Source)
+        ' A culture whose short date is month-first.
+        Dim Culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("en-US")
+        Try
+            ' Queued as at a start at midnight, before the schedule's minute.
+            lbl_Clock_Text = "12:00 AM"
+            Assert.Equal(1, CheckPendingSchedule())
+            TakePendingBackup()
+        Finally
+            Threading.Thread.CurrentThread.CurrentCulture = Culture
+        End Try
+        Assert.Equal("second", File.ReadAllText(Directory.GetFiles(Backups, "b.txt", SearchOption.AllDirectories).Single()))
+        Assert.StartsWith(Backups, History().Single())
+    End Sub
+
+    <Fact>
+    Public Sub DeletedPathsListsAMissingFolderAndNotAnExistingFile()
+        WriteSchedules(Work, "09:00 AM", Path.Combine(Source, "a.txt"), Path.Combine(Work, "gone"), Source)
+        Dim Frm As New Frm_DeletedPath
+        Frm.Show()
+        Try
+            Assert.Equal({Path.Combine(Work, "gone")}, Frm.LVW_PathList.Items.Cast(Of ListViewItem).Select(Function(R) R.Text))
+        Finally
+            Frm.Close()
+        End Try
     End Sub
 
     <Fact>
