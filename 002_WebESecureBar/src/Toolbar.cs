@@ -824,10 +824,7 @@ namespace WebESecureBar
             else
             {
                 XmlDocument xmlDoc = new XmlDocument();
-                string userProfileContent="";
-                userProfileContent = WebESecureLink.ET.Get_KeyValueByIndex(WebESecureLink.TokenAccountIndex, false);
-
-                xmlDoc.LoadXml(CODEC.DecryptString(userProfileContent, WebESecureLink.TokenSerial));
+                WebESecureLink.GetMaxRowNoInToken(ref xmlDoc, ref WebESecureLink.TokenAccountIndex);
                 XmlNodeList logins = xmlDoc.SelectNodes("Token" + WebESecureLink.TokenSerial + "/Login");
                 XmlNodeList profile = xmlDoc.SelectNodes("Token" + WebESecureLink.TokenSerial);
                 for (i = 0; i <= logins.Count - 1; i++)

@@ -536,13 +536,10 @@ namespace WebESecureBar
 				XmlNodeList loginnodes;
 
 				XmlNodeList oldloginnodes;
-				string keyValue = "";
 
-				// Reads the object at WebESecureLink.TokenAccountIndex rather than scanning by
-				// label as loadAccountsEToken does.
-				keyValue =  WebESecureLink.ET.Get_KeyValueByIndex(WebESecureLink.TokenAccountIndex, false);
-
-				xmlXDOC.LoadXml(RegToken.CODEC.DecryptString(keyValue, WebESecureLink.TokenSerial));
+				// Finds the profile object by its label and keeps WebESecureLink.TokenAccountIndex
+				// at it.
+				WebESecureLink.GetMaxRowNoInToken(ref xmlXDOC, ref WebESecureLink.TokenAccountIndex);
 
 				loginnodes=xmlXDOC.SelectNodes("Token" + WebESecureLink.TokenSerial + "/Login");
 				oldloginnodes = xmlXDOC.SelectNodes("Token" + WebESecureLink.TokenSerial);

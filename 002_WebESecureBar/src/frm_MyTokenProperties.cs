@@ -80,6 +80,7 @@ namespace WebESecureBar
 			this.Controls.Add(this.lbl_Properties);
 			this.Controls.Add(this.label1);
 			this.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow;
+			this.KeyPreview = true;
 			this.Name = "frm_MyTokenProperties";
 			this.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen;
 			this.Text = "E-Token Properties";

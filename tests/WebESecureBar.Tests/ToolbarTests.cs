@@ -114,6 +114,34 @@ namespace WebESecureBar.Tests
         }
 
         [Fact]
+        public void ProfileCopiedToATokenWithNoProfilesIsDeletedFromIt()
+        {
+            using (Bar bar = new Bar())
+            {
+                bar.Save("Mail", "alice", "wonder99", false);
+                string[] token = null;
+                Exception error = null;
+                Ui.Run(() => Ui.Click(bar.Toolbar, "mnu_ManageProfiles"), ("frm_AccountManagement", f =>
+                {
+                    try
+                    {
+                        Ui.Select(f, "lvw_System", "Mail");
+                        Ui.Click(f, "btn_Copy");
+                        Ui.Select(f, "lvw_System", "");
+                        Ui.Select(f, "lvw_Token", "Mail");
+                        Ui.Click(f, "btn_Delete");
+                        token = Ui.Items(f, "lvw_Token");
+                    }
+                    catch (Exception e) { error = e; }
+                    f.Close();
+                }));
+                Assert.Null(error);
+                Assert.Empty(token);
+                Assert.DoesNotContain("Mail", WebESecureLink.GetTokenLoginDataXML());
+            }
+        }
+
+        [Fact]
         public void BackUpIsRestoredWithItsPasswordOnly()
         {
             using (Bar bar = new Bar())
