@@ -251,10 +251,8 @@ Module mdl_BasicFunctions
                                     XD2.Load(Application.StartupPath & "\Config\PendingSchedule.xml")
                                     Nodes2 = XD2.SelectNodes("Schedules")
                                     ' Path and BackPath are copied as InnerXml, so any entity
-                                    ' escaping survives the splice. OnDay is today as two-digit
-                                    ' day, separator, two-digit month, separator, four-digit year,
-                                    ' whatever the culture, as TakePendingBackup reads it back.
-                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & Nodes.Item(Idx).SelectSingleNode("Path").InnerXml & "</Path><BackPath>" & Nodes.Item(Idx).SelectSingleNode("BackPath").InnerXml & "</BackPath><OnDay>" & Now.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture) & "</OnDay><OnTime>" & Nodes1.Item(Time).InnerXml & "</OnTime></Schedule>"
+                                    ' escaping survives the splice.
+                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & Nodes.Item(Idx).SelectSingleNode("Path").InnerXml & "</Path><BackPath>" & Nodes.Item(Idx).SelectSingleNode("BackPath").InnerXml & "</BackPath><OnDay>" & PendingScheduleDay() & "</OnDay><OnTime>" & Nodes1.Item(Time).InnerXml & "</OnTime></Schedule>"
                                     XD2.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
                                 End If
                                 Flag = Flag + 1
@@ -273,7 +271,7 @@ Module mdl_BasicFunctions
                                         Dim Nodes2 As XmlNodeList
                                         XD2.Load(Application.StartupPath & "\Config\PendingSchedule.xml")
                                         Nodes2 = XD2.SelectNodes("Schedules")
-                                        Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & Nodes.Item(Idx).SelectSingleNode("Path").InnerXml & "</Path><BackPath>" & Nodes.Item(Idx).SelectSingleNode("BackPath").InnerXml & "</BackPath><OnDay>" & Now.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture) & "</OnDay><OnTime>" & Nodes1.Item(Time).InnerXml & "</OnTime></Schedule>"
+                                        Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & Nodes.Item(Idx).SelectSingleNode("Path").InnerXml & "</Path><BackPath>" & Nodes.Item(Idx).SelectSingleNode("BackPath").InnerXml & "</BackPath><OnDay>" & PendingScheduleDay() & "</OnDay><OnTime>" & Nodes1.Item(Time).InnerXml & "</OnTime></Schedule>"
                                         XD2.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
                                     End If
                                     Flag = Flag + 1
@@ -294,7 +292,7 @@ Module mdl_BasicFunctions
                                         Dim Nodes2 As XmlNodeList
                                         XD2.Load(Application.StartupPath & "\Config\PendingSchedule.xml")
                                         Nodes2 = XD2.SelectNodes("Schedules")
-                                        Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & Nodes.Item(Idx).SelectSingleNode("Path").InnerXml & "</Path><BackPath>" & Nodes.Item(Idx).SelectSingleNode("BackPath").InnerXml & "</BackPath><OnDay>" & Now.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture) & "</OnDay><OnTime>" & Nodes1.Item(Time).InnerXml & "</OnTime></Schedule>"
+                                        Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & Nodes.Item(Idx).SelectSingleNode("Path").InnerXml & "</Path><BackPath>" & Nodes.Item(Idx).SelectSingleNode("BackPath").InnerXml & "</BackPath><OnDay>" & PendingScheduleDay() & "</OnDay><OnTime>" & Nodes1.Item(Time).InnerXml & "</OnTime></Schedule>"
                                         XD2.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
                                     End If
                                     Flag = Flag + 1
@@ -334,7 +332,7 @@ Module mdl_BasicFunctions
                                     ' The address-book entry keeps the user's Application Data
                                     ' path. TakePendingBackup recognises it by the ending Path1,
                                     ' not by this full path.
-                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Application Data\Microsoft\Address Book" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Windows Address Book BackUp" & "</BackPath><OnDay>" & Now.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture) & "</OnDay><OnTime>05:00 PM</OnTime></Schedule>"
+                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Application Data\Microsoft\Address Book" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Windows Address Book BackUp" & "</BackPath><OnDay>" & PendingScheduleDay() & "</OnDay><OnTime>05:00 PM</OnTime></Schedule>"
                                     XD2.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
                                     Flag = Flag + 1
                                 End If
@@ -345,7 +343,7 @@ Module mdl_BasicFunctions
                                 If Nodes3.InnerText = "1" Then
                                     PendingScheduleRowNo = GetLastRowNo("PendingSchedule")
                                     Nodes2 = XD2.SelectNodes("Schedules")
-                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Identities\" & CurrentUser & "\Microsoft\Outlook Express" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Outlook Express BackUp" & "</BackPath><OnDay>" & Now.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture) & "</OnDay><OnTime>05:05 PM</OnTime></Schedule>"
+                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Identities\" & CurrentUser & "\Microsoft\Outlook Express" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Outlook Express BackUp" & "</BackPath><OnDay>" & PendingScheduleDay() & "</OnDay><OnTime>05:05 PM</OnTime></Schedule>"
                                     XD2.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
                                     Flag = Flag + 1
                                 End If
@@ -356,7 +354,7 @@ Module mdl_BasicFunctions
                                 If Nodes3.InnerText = "1" Then
                                     PendingScheduleRowNo = GetLastRowNo("PendingSchedule")
                                     Nodes2 = XD2.SelectNodes("Schedules")
-                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Microsoft\Outlook" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Microsoft Outlook BackUp" & "</BackPath><OnDay>" & Now.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture) & "</OnDay><OnTime>05:10 PM</OnTime></Schedule>"
+                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Microsoft\Outlook" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Microsoft Outlook BackUp" & "</BackPath><OnDay>" & PendingScheduleDay() & "</OnDay><OnTime>05:10 PM</OnTime></Schedule>"
                                     XD2.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
                                     Flag = Flag + 1
                                 End If
@@ -375,7 +373,7 @@ Module mdl_BasicFunctions
                                 If Nodes3.InnerText = "1" Then
                                     PendingScheduleRowNo = GetLastRowNo("PendingSchedule")
                                     Nodes2 = XD2.SelectNodes("Schedules")
-                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Identities\" & CurrentUser & "\Microsoft\Outlook Express" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Outlook Express BackUp" & "</BackPath><OnDay>" & Now.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture) & "</OnDay><OnTime>05:05 PM</OnTime></Schedule>"
+                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Identities\" & CurrentUser & "\Microsoft\Outlook Express" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Outlook Express BackUp" & "</BackPath><OnDay>" & PendingScheduleDay() & "</OnDay><OnTime>05:05 PM</OnTime></Schedule>"
                                     XD2.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
                                     Flag = Flag + 1
                                 End If
@@ -386,7 +384,7 @@ Module mdl_BasicFunctions
                                 If Nodes3.InnerText = "1" Then
                                     PendingScheduleRowNo = GetLastRowNo("PendingSchedule")
                                     Nodes2 = XD2.SelectNodes("Schedules")
-                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Microsoft\Outlook" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Microsoft Outlook BackUp" & "</BackPath><OnDay>" & Now.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture) & "</OnDay><OnTime>05:10 PM</OnTime></Schedule>"
+                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Microsoft\Outlook" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Microsoft Outlook BackUp" & "</BackPath><OnDay>" & PendingScheduleDay() & "</OnDay><OnTime>05:10 PM</OnTime></Schedule>"
                                     XD2.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
                                     Flag = Flag + 1
                                 End If
@@ -405,7 +403,7 @@ Module mdl_BasicFunctions
                                 If Nodes3.InnerText = "1" Then
                                     PendingScheduleRowNo = GetLastRowNo("PendingSchedule")
                                     Nodes2 = XD2.SelectNodes("Schedules")
-                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Microsoft\Outlook" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Microsoft Outlook BackUp" & "</BackPath><OnDay>" & Now.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture) & "</OnDay><OnTime>05:10 PM</OnTime></Schedule>"
+                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Microsoft\Outlook" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Microsoft Outlook BackUp" & "</BackPath><OnDay>" & PendingScheduleDay() & "</OnDay><OnTime>05:10 PM</OnTime></Schedule>"
                                     XD2.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
                                     Flag = Flag + 1
                                 End If
@@ -436,6 +434,13 @@ Module mdl_BasicFunctions
             Time = (((Val(Microsoft.VisualBasic.Left(TimeVal, 2)) Mod 12) * 60) + (Val(Mid(TimeVal, 4, 2))))
         End If
         Return Time
+    End Function
+    ''' <summary>
+    ''' Today as the OnDay of a PendingSchedule.xml entry: two-digit day, two-digit month and
+    ''' four-digit year, "dd/MM/yyyy" whatever the culture, as TakePendingBackup reads it back.
+    ''' </summary>
+    Public Function PendingScheduleDay() As String
+        Return Now.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture)
     End Function
     ''' <summary>
     ''' Runs every due entry in PendingSchedule.xml. Entries ending in Path3, Path1 or Path2 back up

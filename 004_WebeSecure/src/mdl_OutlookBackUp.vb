@@ -338,13 +338,13 @@ Module mdl_OutlookBackUp
                             xmlNodeList = xmlDoc.SelectNodes("Schedules")
                             ' BackPath stores the dated folder, not the time or user subfolder.
                             ' OnTime is fixed to the Microsoft Outlook slot, and OnDay is today's
-                            ' date in the dd/MM/yyyy layout that TakePendingBackup reads.
+                            ' date.
                             xmlNodeList(0).InnerXml = xmlNodeList(0).InnerXml & _
                                                             "<Schedule>" & _
                                                              "<No>" & LastRowNo & "</No>" & _
                                                              "<Path>" & mdl_FolderName_Back & "</Path>" & _
                                                              "<BackPath>" & newFolderFullName & "</BackPath>" & _
-                                                             "<OnDay>" & System.DateTime.Now.ToString("dd/MM/yyyy", Globalization.CultureInfo.InvariantCulture) & "</OnDay>" & _
+                                                             "<OnDay>" & PendingScheduleDay() & "</OnDay>" & _
                                                              "<OnTime>05:10 PM</OnTime>" & _
                                                              "</Schedule>"
                             xmlDoc.Save(Application.StartupPath & "\Config\" & "PendingSchedule.xml")
