@@ -89,7 +89,7 @@ Public Class Form1
 
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        ProcessCommandThread.Abort()
+        If ProcessCommandThread IsNot Nothing Then ProcessCommandThread.Abort()
         ProcessCommandThread = Nothing
     End Sub
 
@@ -113,6 +113,7 @@ Public Class Form1
         Catch
             txt_Report.AppendText("Error Connencting Server..." & vbCrLf)
             lbl_Caption.Text = "Error Connencting Server..."
+            System.IO.File.Delete(mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml")
         End Try
 
         If System.IO.File.Exists(mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml") Then
@@ -135,7 +136,7 @@ Public Class Form1
             lbl_Caption.Text = "Creating Folders.."
 
             For ind = 0 To xmlnode.Count - 1
-                If System.IO.Directory.Exists(mdl_DownloadPath & xmlnode(ind).InnerText) = False Then
+                If System.IO.Directory.Exists(mdl_DownloadPath & xmlnode(ind).InnerText) = False AndAlso InProgramFolder(mdl_DownloadPath & xmlnode(ind).InnerText) Then
                     txt_Report.AppendText(mdl_DownloadPath & xmlnode(ind).InnerText & vbCrLf)
                     lbl_Caption.Text = mdl_DownloadPath & xmlnode(ind).InnerText
                     System.IO.Directory.CreateDirectory(mdl_DownloadPath & xmlnode(ind).InnerText)
@@ -152,6 +153,7 @@ Public Class Form1
                 Try
                     txt_Report.AppendText(vbCrLf & mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText & vbCrLf)
                     lbl_Caption.Text = mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText
+                    If Not InProgramFolder(mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText) Then Throw New System.IO.IOException("Outside the program folder")
                     System.IO.File.Copy(mdl_DownloadPath & "\" & xmlnode1.InnerText, mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText, True)
                 Catch Ex As Exception
                 End Try
@@ -166,8 +168,13 @@ Public Class Form1
                 Try
                     txt_Report.AppendText(vbCrLf & mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText & vbCrLf)
                     lbl_Caption.Text = "Updating File  " & mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText
+                    If Not InProgramFolder(mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText) Then Throw New System.IO.IOException("Outside the program folder")
                     Unzip(mdl_DownloadPath & "\temp\WEBeSECURE.zip", mdl_DownloadPath & "\" & xmlnode2.InnerText, xmlnode1.InnerText)
                 Catch
+                    ' A file that can't be installed stops the update: nothing more is registered or run, and the program is not started half-updated.
+                    txt_Report.AppendText(vbCrLf & "Update Failed !")
+                    lbl_Caption.Text = "Update Failed !"
+                    Exit Sub
                 End Try
             Next
             xmlnode = xmldoc.SelectNodes("LiveUpdate/Updates/RegAsm")
@@ -180,10 +187,11 @@ Public Class Form1
                 Try
                     txt_Report.AppendText(vbCrLf & "Registering " & mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText & vbCrLf)
                     lbl_Caption.Text = "Registering File  " & mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText
-                    Kmd = ReCMD & "\Microsoft.NET\Framework\v2.0.50727\Regasm.exe """ & mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText & """ /codebase"
+                    ' Regasm is started by itself; the list's folder and file name are only its quoted argument (a file name holds no quote).
+                    Kmd = """" & (mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText).Replace("""", "") & """ /codebase"
                     Kmd = Kmd.Replace("\\", "\")
                     Try
-                        Shell(Kmd, AppWinStyle.Hide, True)
+                        Process.Start(New ProcessStartInfo(ReCMD & "\Microsoft.NET\Framework\v2.0.50727\Regasm.exe", Kmd) With {.WindowStyle = ProcessWindowStyle.Hidden}).WaitForExit()
                     Catch ex As Exception
                     End Try
                 Catch
@@ -343,7 +351,8 @@ Public Class Form1
         End If
         Dim streamWriter As IO.FileStream = New IO.FileStream(System.IO.Path.Combine(UnzipToFolder, System.IO.Path.GetFileName(theEntry.Name)), IO.FileMode.Create)
         Dim binaryWriter As IO.BinaryWriter = New IO.BinaryWriter(streamWriter, System.Text.Encoding.ASCII)
-        Do While size > 0
+        ' A size below 0 is unknown: the entry is read to its end all the same.
+        Do While size <> 0
             size = s.Read(data, 0, data.Length)
             binaryWriter.Write(data, 0, size)
         Loop
@@ -351,6 +360,12 @@ Public Class Form1
         binaryWriter.Close()
         streamWriter.Close()
     End Sub
+
+    ' Whether a path named by the update list stays inside the program folder.
+    Private Function InProgramFolder(ByVal ListPath As String) As Boolean
+        Dim Folder As String = GetFullPath((mdl_DownloadPath & "\").Replace("\"c, DirectorySeparatorChar)).TrimEnd(DirectorySeparatorChar) & DirectorySeparatorChar
+        Return (GetFullPath(ListPath.Replace("\"c, DirectorySeparatorChar)) & DirectorySeparatorChar).StartsWith(Folder, StringComparison.Ordinal)
+    End Function
 
     Private Sub txt_Report_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles txt_Report.TextChanged
         If txt_Report.Text.Length > 0 Then

@@ -56,6 +56,56 @@ Public Class LiveUpdateTests
         Assert.EndsWith("Update Complete !", Updater.txt_Report.Text)
     End Sub
 
+    ' Runs the updater until it closes itself or shows a failure (30 seconds at most).
+    Private Function RunUpdater() As Form1
+        Dim Updater As New Form1
+        Dim Ticks As Integer = 0
+        Dim Guard As New Timer With {.Interval = 100, .Enabled = True}
+        AddHandler Guard.Tick, Sub()
+                                   Ticks += 1
+                                   If Updater.lbl_Caption.Text = "Update Failed !" OrElse Ticks > 300 Then Updater.Close()
+                               End Sub
+        Application.Run(Updater)
+        Guard.Dispose()
+        Return Updater
+    End Function
+
+    <Fact>
+    Public Sub AFileMissingFromThePackageIsReportedAsAFailure()
+        Using Zip As New ZipOutputStream(File.Create(Path.Combine(Source, "LiveUpdate", "WEBeSECURE.zip")))
+            Zip.SetLevel(0)
+            Zip.PutNextEntry(New ZipEntry("Notes.txt"))
+            Zip.Write(New Byte(2999) {}, 0, 3000)
+        End Using
+        WriteList("2", "1", "<CopyFiles><FileName>Guide.txt</FileName><FilePath></FilePath></CopyFiles>")
+        Assert.EndsWith("Update Failed !", RunUpdater().txt_Report.Text)
+    End Sub
+
+    ' A package written where the writer can't go back: each entry's size follows its data, not its header.
+    Private Class UnseekableStream
+        Inherits MemoryStream
+        Public Overrides ReadOnly Property CanSeek As Boolean
+            Get
+                Return False
+            End Get
+        End Property
+    End Class
+
+    <Fact>
+    Public Sub AnEntryOfUnknownSizeIsInstalledWithItsContent()
+        Dim Guide As String = ""
+        For i As Integer = 1 To 100 : Guide &= Guid.NewGuid().ToString() : Next
+        Dim Package As New UnseekableStream
+        Using Zip As New ZipOutputStream(Package)
+            Zip.PutNextEntry(New ZipEntry("Guide.txt"))
+            Zip.Write(Text.Encoding.ASCII.GetBytes(Guide), 0, Guide.Length)
+        End Using
+        File.WriteAllBytes(Path.Combine(Source, "LiveUpdate", "WEBeSECURE.zip"), Package.ToArray())
+        WriteList("2", "1", "<CopyFiles><FileName>Guide.txt</FileName><FilePath></FilePath></CopyFiles>")
+        RunUpdater()
+        Assert.Equal(Guide, File.ReadAllText(Path.Combine(ProgramFolder, "Guide.txt")))
+    End Sub
+
     <Fact>
     Public Sub WithTheServerDownNoUpdatesAreAvailable()
         WEBeSECURELiveUpdate.My.MySettings.Default("LiveUpdateServer") = "http://127.0.0.1:9"
@@ -63,6 +113,19 @@ Public Class LiveUpdateTests
         Updater.Show()
         Try
             Assert.Equal("Updates are not available at this time !", Updater.lbl_Caption.Text)
+        Finally
+            Updater.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub StopDownloadNowCanBeClickedTwice()
+        WEBeSECURELiveUpdate.My.MySettings.Default("LiveUpdateServer") = "http://127.0.0.1:9"
+        Dim Updater As New Form1
+        Updater.Show()
+        Try
+            Updater.Button1.PerformClick()
+            Updater.Button1.PerformClick()
         Finally
             Updater.Close()
         End Try
