@@ -21,14 +21,16 @@ Public Class RegisterCOM
             If Directory.Exists(sys32Path & "\Microsoft.NET\Framework") Then
                 If Directory.Exists(sys32Path & "\Microsoft.NET\Framework\v2.0.50727") Then
                     If File.Exists(Application.StartupPath & "\WebESecureBar.dll") Then
-                        ' sys32Path is reused to hold the full command line, with both paths
-                        ' quoted so spaces survive.
-                        sys32Path = """" & sys32Path & "\Microsoft.NET\Framework\v2.0.50727\Regasm.exe"" """ & Application.StartupPath & "\WebESecureBar.dll"" /codebase"
+                        ' sys32Path is reused to hold Regasm's path; the DLL's path is quoted so
+                        ' spaces survive.
+                        sys32Path = sys32Path & "\Microsoft.NET\Framework\v2.0.50727\Regasm.exe"
                         Me.PictureBox1.Visible = True
                         Try
-                            ' Wait True blocks the form until Regasm exits, and only an exception
-                            ' from Shell selects the failure text.
-                            Shell(sys32Path, AppWinStyle.Hide, True)
+                            ' The form waits until Regasm exits; an exception or Regasm's error
+                            ' exit code selects the failure text.
+                            Dim Regasm As Process = Process.Start(New ProcessStartInfo(sys32Path, """" & Application.StartupPath & "\WebESecureBar.dll"" /codebase") With {.WindowStyle = ProcessWindowStyle.Hidden})
+                            Regasm.WaitForExit()
+                            If Regasm.ExitCode <> 0 Then Throw New ApplicationException("Regasm exited with code " & Regasm.ExitCode)
                             Me.lbl_Reg.Text = "Registration process completed sucessfully."
                         Catch ex As Exception
                             Me.lbl_Reg.Text = "Fail to Register Components."
@@ -56,6 +58,8 @@ Public Class RegisterCOM
         Dim BackgroundBrush As Drawing.Drawing2D.LinearGradientBrush = New Drawing2D.LinearGradientBrush(rect, Color1, Color2, Angle)
         Dim pGraphics As Drawing.Graphics = System.Drawing.Graphics.FromImage(btm)
         pGraphics.FillRectangle(BackgroundBrush, rect)
+        pGraphics.Dispose()
+        BackgroundBrush.Dispose()
         FRM.BackgroundImage = btm
     End Sub
 End Class

@@ -22,6 +22,20 @@ Public Class RegisterCOMTests
     End Sub
 
     <Fact>
+    Public Sub RegisterReportsAFailureOfRegasm()
+        Dim windir As String = Path.GetFullPath(Path.Combine(Application.StartupPath, "..", "..", "..", "..", "windows"))
+        File.Move(Application.StartupPath & "/WebESecureBar.dll", Application.StartupPath & "/WebESecureBar.dll.away")
+        Try
+            ' Regasm ends with an error on a file that is no assembly.
+            File.WriteAllText(Application.StartupPath & "/WebESecureBar.dll", "not an assembly")
+            Assert.Equal("Fail to Register Components.", Register(windir))
+        Finally
+            File.Delete(Application.StartupPath & "/WebESecureBar.dll")
+            File.Move(Application.StartupPath & "/WebESecureBar.dll.away", Application.StartupPath & "/WebESecureBar.dll")
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub RegisterReportsAMissingFrameworkOrDll()
         Dim windir As String = Path.Combine(Path.GetTempPath(), "windir-" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(windir, "Microsoft.NET", "Framework"))
