@@ -73,8 +73,8 @@ Public Class frm_ExcludeDomainAutoLogin
 
     ''' <summary>
     ''' The whole file is rewritten from the list each time. Serial is the zero-based row index. The
-    ''' XML is built by string concatenation, so a domain containing &amp; or &lt; makes LoadXml
-    ''' throw before Save runs. The button then stays enabled.
+    ''' XML is built as text, with SecurityElement.Escape on each cell, so a domain containing &amp;
+    ''' or &lt; is stored as it was typed.
     ''' </summary>
     Public Sub UpdateSettings()
         Dim xmlDoc As New XmlDocument
@@ -87,8 +87,8 @@ Public Class frm_ExcludeDomainAutoLogin
         For Each lvi As ListViewItem In lvw_Exclude.Items
             xmlContent.Append("<Domains>")
             xmlContent.Append("<Serial>" & ctr & "</Serial>")
-            xmlContent.Append("<DomainName>" & lvi.Text & "</DomainName>")
-            xmlContent.Append("<TokenRegID>" & lvi.SubItems(1).Text & "</TokenRegID>")
+            xmlContent.Append("<DomainName>" & System.Security.SecurityElement.Escape(lvi.Text) & "</DomainName>")
+            xmlContent.Append("<TokenRegID>" & System.Security.SecurityElement.Escape(lvi.SubItems(1).Text) & "</TokenRegID>")
 
             xmlContent.Append("</Domains>")
 

@@ -28,6 +28,10 @@ Public Class frm_HideDrives
     Private setHours As Integer
     Private setMins As Integer
 
+    ' Lock entries and hidden letters of drives with no row, such as an unplugged disk; Apply keeps them.
+    Private AbsentLocks As String = ""
+    Private AbsentDrives As New ArrayList
+
     ''' <summary>
     ''' Each row's text starts with the two-character root such as "D:", and the other methods rely
     ''' on its first letter. Every row also gets an empty second subitem for the lock token, which
@@ -142,9 +146,11 @@ Public Class frm_HideDrives
         Loop
 
         'Mark Restricted/UNRestricted
+        AbsentDrives = New ArrayList(AR)
         For i As Integer = 0 To LST_Drives.Items.Count - 1
             If AR.Contains(Strings.Left(LST_Drives.Items.Item(i).Text, 1).ToUpper) Then
                 LST_Drives.Items.Item(i).Checked = True
+                AbsentDrives.Remove(Strings.Left(LST_Drives.Items.Item(i).Text, 1).ToUpper)
             End If
         Next
     End Sub
@@ -181,11 +187,11 @@ Public Class frm_HideDrives
     End Function
     Private Sub Btn_HidePartitions_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Btn_HidePartitions.Click
         Try
-            Dim BufferStr As String = ""
+            Dim BufferStr As String = AbsentLocks
             For Each ListItem As ListViewItem In LST_Drives.Items
                 ' A newly ticked drive has no token yet, so it is stamped with the current token.
                 ' A drive that already has a token keeps its original owner. Unticked drives are
-                ' left out and so lose their lock entry.
+                ' left out and so lose their lock entry; drives with no row keep theirs.
                 If ListItem.Checked = True And ListItem.SubItems.Item(1).Text = "" Then
                     BufferStr &= "<Lock1> <DriveName>" & Strings.Left(ListItem.SubItems.Item(0).Text, 1).ToUpper.Trim & "</DriveName>" + vbCrLf + "<Locked>" & CurrentTokenRegID & "</Locked></Lock1>" + vbCrLf
                 ElseIf ListItem.Checked = True Then
@@ -207,9 +213,9 @@ Public Class frm_HideDrives
             End If
         Catch
         End Try
-        ' Collects the ticked letters, including drives locked by other tokens, so the registry
-        ' mask always matches the lock list just written.
-        Dim SelectedDrives As New ArrayList
+        ' Collects the ticked letters, including drives locked by other tokens, and the hidden
+        ' letters of drives with no row, so the registry mask matches the lock list just written.
+        Dim SelectedDrives As New ArrayList(AbsentDrives)
         For i As Integer = 0 To LST_Drives.Items.Count - 1
             If LST_Drives.Items(i).Checked = True Then
                 SelectedDrives.Add(Strings.Left(LST_Drives.Items(i).SubItems.Item(0).Text, 1))
@@ -280,8 +286,10 @@ Public Class frm_HideDrives
                 ' upper-cased first letter.
                 Dim NodeLst As Xml.XmlNodeList = Doc.SelectNodes("Lock/Lock1")
                 For Each Nd As Xml.XmlNode In NodeLst
+                    Dim Present As Boolean = False
                     For Each l As ListViewItem In LST_Drives.Items
                         If Strings.Left(l.SubItems.Item(0).Text, 1).ToUpper.Trim = Nd.SelectSingleNode("DriveName").InnerText Then
+                            Present = True
                             l.SubItems.Item(1).Text = Nd.SelectSingleNode("Locked").InnerText
                             ' Red marks a drive locked by a different token, which this user
                             ' cannot unlock.
@@ -290,6 +298,8 @@ Public Class frm_HideDrives
                             End If
                         End If
                     Next
+                    ' A drive with no row keeps its entry for Apply to write back.
+                    If Not Present Then AbsentLocks &= Nd.OuterXml
                 Next
             End If
         Catch ex As Exception

@@ -19,6 +19,9 @@ Public Class frm_IERestrict
     ''' </summary>
     Dim UpdateSetting As Boolean = False
 
+    ' The stored block-all owner when it is another token; UpdateSettings writes it back.
+    Dim BlockAllTokenID As String = ""
+
     Private Sub frm_IERestrict_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         ' The designer sets KeyPreview to True, so Escape reaches the form even when a list or
         ' text box has focus.
@@ -68,6 +71,7 @@ Public Class frm_IERestrict
                         ' When block-all belongs to another token, the checkbox and the permission
                         ' controls are locked, and this label names the owning ID.
                         lbl_InternetRestrictedBy.Text = "Restricted by E-Token of RegID " + N1.InnerText.ToLower
+                        BlockAllTokenID = N1.InnerText
                     End If
                 Else
                     chk_BlockInternet.Checked = False
@@ -122,7 +126,8 @@ Public Class frm_IERestrict
         SB.Append(chk_BlockInternet.Checked.ToString.ToLower)
         SB.Append("</Value>")
         SB.Append("<TokenID>")
-        SB.Append(Mdl_TokenInfo.CurrentTokenRegID)
+        ' Block-all owned by another token keeps that owner; otherwise the current token owns it.
+        SB.Append(IIf(BlockAllTokenID <> "", BlockAllTokenID, Mdl_TokenInfo.CurrentTokenRegID))
         SB.Append("</TokenID>")
         SB.Append("</BlockAll>")
 

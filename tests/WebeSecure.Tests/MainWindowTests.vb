@@ -1,6 +1,6 @@
 ''' <summary>
-''' The main window: its start, the backup its timer takes at a schedule's minute, and a setting.
-''' Each test starts from an empty Config folder.
+''' The main window: its start, the backup its timer takes at a schedule's minute, a setting, and
+''' the settings forms of its Tools menu. Each test starts from an empty Config folder.
 ''' </summary>
 Public Class MainWindowTests
     Implements IDisposable
@@ -104,5 +104,96 @@ Public Class MainWindowTests
         Window.nud_LogOutSeconds.Value = 120
         Assert.Equal(120, Global_LogOutSeconds)
         Assert.Equal(120, LoadAutoLogOutTime())
+    End Sub
+
+    ''' <summary>
+    ''' Runs the action with the named file of the system folder absent at first, and puts back what stood there before.
+    ''' </summary>
+    Private Shared Sub WithSystemFile(ByVal Name As String, ByVal Action As Action)
+        Dim FileName As String = Environment.GetFolderPath(Environment.SpecialFolder.System) & "\" & Name
+        Dim Old As Byte() = If(File.Exists(FileName), File.ReadAllBytes(FileName), Nothing)
+        File.Delete(FileName)
+        Try
+            Action()
+        Finally
+            If Old Is Nothing Then File.Delete(FileName) Else File.WriteAllBytes(FileName, Old)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AnExcludedDomainWithAnAmpersandIsSavedAndReadBack()
+        WithSystemFile("WINSax12.dll",
+            Sub()
+                Using Frm As New frm_ExcludeDomainAutoLogin
+                    Frm.Show()
+                    Frm.txt_DomainName.Text = "tom&jerry.example"
+                    Frm.Btn_AddDirect.PerformClick()
+                    Assert.Equal({"Settings Updated !"}, Answering(Sub() Frm.Btn_UpdateSetttings.PerformClick()))
+                    Frm.Close()
+                End Using
+                Using Frm As New frm_ExcludeDomainAutoLogin
+                    Frm.Show()
+                    Assert.Equal({"tom&jerry.example"}, Frm.lvw_Exclude.Items.Cast(Of ListViewItem).Select(Function(R) R.Text))
+                    Frm.Close()
+                End Using
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub SavingRestrictionsKeepsTheBlockAllOwnerOfAnotherToken()
+        WithSystemFile("WINSdx11.dll",
+            Sub()
+                Dim FileName As String = Environment.GetFolderPath(Environment.SpecialFolder.System) & "\WINSdx11.dll"
+                File.WriteAllText(FileName, "<IE><BlockAll><Value>true</Value><TokenID>other-token</TokenID></BlockAll></IE>")
+                Using Frm As New frm_IERestrict
+                    Frm.Show()
+                    Assert.False(Frm.chk_BlockInternet.Enabled)
+                    Frm.txt_SiteName.Text = "Example"
+                    Frm.txt_DomainName.Text = "www.example.com"
+                    Frm.Btn_AddDirect.PerformClick()
+                    Answering(Sub() Frm.Btn_UpdateSetttings.PerformClick())
+                    Frm.Close()
+                End Using
+                Dim Saved As New Xml.XmlDocument
+                Saved.Load(FileName)
+                Assert.Equal("true", Saved.SelectSingleNode("IE/BlockAll/Value").InnerText)
+                Assert.Equal("other-token", Saved.SelectSingleNode("IE/BlockAll/TokenID").InnerText)
+                Assert.Equal("www.example.com", Saved.SelectSingleNode("IE/Domains/DomainName").InnerText)
+            End Sub)
+    End Sub
+
+    <Fact>
+    Public Sub HideDrivesKeepsTheLockAndTheHideBitOfADriveThatIsNotPresent()
+        ' Opened afresh each time: the form's own handle on the key drops what an older one holds.
+        Dim Explorer As Func(Of Microsoft.Win32.RegistryKey) = Function() Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Policies\Explorer")
+        Dim Names As String() = {"NoDrives", "NoViewOnDrive"}
+        Dim OldMasks As Object() = Names.Select(Function(N) Explorer().GetValue(N)).ToArray()
+        WithSystemFile("WINLHdd1.dll",
+            Sub()
+                Dim FileName As String = Environment.GetFolderPath(Environment.SpecialFolder.System) & "\WINLHdd1.dll"
+                ' Drive D, which has no row here, hidden and locked by another token.
+                Using Key As Microsoft.Win32.RegistryKey = Explorer()
+                    For Each N As String In Names : Key.SetValue(N, 8) : Next
+                End Using
+                CODEC.EncWrite(FileName, "<Lock><Lock1> <DriveName>D</DriveName>" & vbCrLf & "<Locked>other-token</Locked></Lock1>" & vbCrLf & "</Lock>")
+                Try
+                    Using Frm As New frm_HideDrives
+                        Frm.Show()
+                        Assert.DoesNotContain(Frm.LST_Drives.Items.Cast(Of ListViewItem), Function(R) R.Text.StartsWith("D"))
+                        Answering(Sub() Frm.Btn_HidePartitions.PerformClick(), DialogResult.Cancel)
+                        Frm.Close()
+                    End Using
+                    Assert.Equal({8, 8}, Names.Select(Function(N) CInt(Explorer().GetValue(N, 0))))
+                    Dim Locks As New Xml.XmlDocument
+                    Locks.LoadXml(CODEC.EncRead(FileName))
+                    Assert.Equal("other-token", Locks.SelectSingleNode("Lock/Lock1[DriveName='D']/Locked").InnerText)
+                Finally
+                    Using Key As Microsoft.Win32.RegistryKey = Explorer()
+                        For I As Integer = 0 To 1
+                            If OldMasks(I) Is Nothing Then Key.DeleteValue(Names(I), False) Else Key.SetValue(Names(I), OldMasks(I))
+                        Next
+                    End Using
+                End Try
+            End Sub)
     End Sub
 End Class
