@@ -92,6 +92,7 @@ Partial Class Frm_DeletedPath
         Me.Controls.Add(Me.Btn_Refresh)
         Me.Controls.Add(Me.LVW_PathList)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedSingle
+        Me.KeyPreview = True
         Me.MaximizeBox = False
         Me.MinimizeBox = False
         Me.Name = "Frm_DeletedPath"

@@ -189,7 +189,8 @@ Public Class frm_AutoBackUpLog
                             End If
                         End If
                     End If
-                    Dim lfont As New Font("Verdana", 7, FontStyle.Regular)
+                    ' Made once per form, so reloads share the one font.
+                    Static lfont As New Font("Verdana", 7, FontStyle.Regular)
                     lvwitem.Font = lfont
                     ' Alternate striping only happens in Normal mode. With 0-based I, the 2nd, 4th
                     ' and later even-numbered rows are tinted.

@@ -149,6 +149,7 @@ Partial Class frm_ExcludeDomainAutoLogin
         Me.Controls.Add(Me.txt_DomainName)
         Me.Controls.Add(Me.Label3)
         Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
+        Me.KeyPreview = True
         Me.Name = "frm_ExcludeDomainAutoLogin"
         Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
         Me.Text = "Exclude Domain for Auto Login"

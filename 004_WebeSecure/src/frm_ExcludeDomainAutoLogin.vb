@@ -46,11 +46,9 @@ Public Class frm_ExcludeDomainAutoLogin
                           MsgBoxStyle.YesNoCancel, "Confirm Restriction Removal !") = MsgBoxResult.Yes Then
 
                     lvw_Exclude.Items.Remove(lvi)
+                    ' Only a removal enables the button; No or Cancel leave the list unchanged.
+                    Btn_UpdateSetttings.Enabled = True
                 End If
-
-                ' The button is enabled after any answer, including No or Cancel, so closing then
-                ' prompts to save.
-                Btn_UpdateSetttings.Enabled = True
 
             Else
                 MsgBox("This excluded domain is created with E-Token of Registration ID " & _

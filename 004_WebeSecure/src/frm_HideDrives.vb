@@ -211,7 +211,10 @@ Public Class frm_HideDrives
                 BufferStr = "<Lock></Lock>"
                 CODEC.EncWrite(Environment.GetFolderPath(Environment.SpecialFolder.System) + "\WINLHdd1.dll", BufferStr)
             End If
-        Catch
+        Catch ex As Exception
+            ' The registry is left as it is, so it stays in step with the lock list on disk.
+            MsgBox("There was an error While saving the drive locks..as follows..." & vbCrLf & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "Hide Drives")
+            Exit Sub
         End Try
         ' Collects the ticked letters, including drives locked by other tokens, and the hidden
         ' letters of drives with no row, so the registry mask matches the lock list just written.
@@ -228,15 +231,15 @@ Public Class frm_HideDrives
         RegKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Policies\Explorer")
 
         ' NoDrives hides the drives in Explorer and NoViewOnDrive blocks opening them, and both
-        ' take the same mask. A zero mask removes both values instead of storing 0. A missing
-        ' value makes DeleteValue throw, which the empty Catch absorbs.
+        ' take the same mask. A zero mask removes both values instead of storing 0; a missing
+        ' value is passed over, so the other is still removed.
         If DriveMask > 0 Then
             RegKey.SetValue("NoDrives", DriveMask)
             RegKey.SetValue("NoViewOnDrive", DriveMask)
         Else
             Try
-                RegKey.DeleteValue("NoViewOnDrive")
-                RegKey.DeleteValue("NoDrives")
+                RegKey.DeleteValue("NoViewOnDrive", False)
+                RegKey.DeleteValue("NoDrives", False)
             Catch
             End Try
         End If

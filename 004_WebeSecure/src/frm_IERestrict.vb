@@ -59,9 +59,10 @@ Public Class frm_IERestrict
                 N = XD.SelectSingleNode("IE/BlockAll/Value")
                 If N.InnerText.ToLower = "true" Then
                     ' Checking the box raises CheckedChanged, which enables Btn_UpdateSetttings
-                    ' and calls EnablePermission(True). The token test below can then turn the
-                    ' permission controls off again.
+                    ' and calls EnablePermission(True). Nothing is edited yet, so the button is
+                    ' turned off again; the token test below can turn the permission controls off.
                     chk_BlockInternet.Checked = True
+                    Btn_UpdateSetttings.Enabled = False
                     N1 = XD.SelectSingleNode("IE/BlockAll/TokenID")
                     ' The stored ID is lowercased before the comparison, but CurrentTokenRegID is
                     ' used as it is.

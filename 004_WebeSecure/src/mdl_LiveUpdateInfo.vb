@@ -38,55 +38,59 @@ Module mdl_LiveUpdateInfo
         Catch
             IfCurrentVersionIsOld = False
         End Try
-        If System.IO.File.Exists(mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml") Then
-
-            Dim XDoc As New XmlDocument
-            XDoc.XmlResolver = Nothing
-            XDoc.Load(mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml")
-            Dim RevNo = XDoc.SelectSingleNode("LiveUpdate/RevNo").InnerText
-            Dim TokenNo = XDoc.SelectSingleNode("LiveUpdate/Token").InnerText
-            If Val(RevNo) > Glb_Pub_RevNo Then
-                IfCurrentVersionIsOld = True
-            ElseIf Val(RevNo) = Glb_Pub_RevNo Then
-                If Val(TokenNo) > Glb_Pub_TokenNo Then
-                    IfCurrentVersionIsOld = True
-                End If
-            End If
-
-        End If
-        If System.IO.File.Exists(mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml") Then
-            Dim XDoc As New XmlDocument
-            XDoc.XmlResolver = Nothing
-            XDoc.Load(mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml")
-            Dim RevNo = XDoc.SelectSingleNode("LiveUpdate/RevNo").InnerText
-            Dim TokenNo = XDoc.SelectSingleNode("LiveUpdate/Token").InnerText
-            If Val(RevNo) > Glb_Pub_RevNo Then
-                IfCurrentVersionIsOld = True
-            ElseIf Val(RevNo) = Glb_Pub_RevNo Then
-                If Val(TokenNo) > Glb_Pub_TokenNo Then
-                    IfCurrentVersionIsOld = True
-                End If
-            End If
-        End If
+        ' A reply that is not the update list, such as an error page, reads as no update.
         Try
-            CL.DownloadFile(My.Settings.LiveUpdateServer & "/LiveUpdate/WEBeSECURELiveUpdate.xml", mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml")
+            If System.IO.File.Exists(mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml") Then
 
+                Dim XDoc As New XmlDocument
+                XDoc.XmlResolver = Nothing
+                XDoc.Load(mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml")
+                Dim RevNo = XDoc.SelectSingleNode("LiveUpdate/RevNo").InnerText
+                Dim TokenNo = XDoc.SelectSingleNode("LiveUpdate/Token").InnerText
+                If Val(RevNo) > Glb_Pub_RevNo Then
+                    IfCurrentVersionIsOld = True
+                ElseIf Val(RevNo) = Glb_Pub_RevNo Then
+                    If Val(TokenNo) > Glb_Pub_TokenNo Then
+                        IfCurrentVersionIsOld = True
+                    End If
+                End If
+
+            End If
+            If System.IO.File.Exists(mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml") Then
+                Dim XDoc As New XmlDocument
+                XDoc.XmlResolver = Nothing
+                XDoc.Load(mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml")
+                Dim RevNo = XDoc.SelectSingleNode("LiveUpdate/RevNo").InnerText
+                Dim TokenNo = XDoc.SelectSingleNode("LiveUpdate/Token").InnerText
+                If Val(RevNo) > Glb_Pub_RevNo Then
+                    IfCurrentVersionIsOld = True
+                ElseIf Val(RevNo) = Glb_Pub_RevNo Then
+                    If Val(TokenNo) > Glb_Pub_TokenNo Then
+                        IfCurrentVersionIsOld = True
+                    End If
+                End If
+            End If
+            Try
+                CL.DownloadFile(My.Settings.LiveUpdateServer & "/LiveUpdate/WEBeSECURELiveUpdate.xml", mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml")
+
+            Catch
+            End Try
+            If System.IO.File.Exists(mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml") Then
+                Dim XDoc As New XmlDocument
+                XDoc.XmlResolver = Nothing
+                XDoc.Load(mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml")
+                Dim RevNo = XDoc.SelectSingleNode("LiveUpdate/RevNo").InnerText
+                Dim TokenNo = XDoc.SelectSingleNode("LiveUpdate/Token").InnerText
+                If Val(RevNo) > Glb_Pub_RevNo Then
+                    IfCurrentVersionIsOld = True
+                ElseIf Val(RevNo) = Glb_Pub_RevNo Then
+                    If Val(TokenNo) > Glb_Pub_TokenNo Then
+                        IfCurrentVersionIsOld = True
+                    End If
+                End If
+            End If
         Catch
         End Try
-        If System.IO.File.Exists(mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml") Then
-            Dim XDoc As New XmlDocument
-            XDoc.XmlResolver = Nothing
-            XDoc.Load(mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml")
-            Dim RevNo = XDoc.SelectSingleNode("LiveUpdate/RevNo").InnerText
-            Dim TokenNo = XDoc.SelectSingleNode("LiveUpdate/Token").InnerText
-            If Val(RevNo) > Glb_Pub_RevNo Then
-                IfCurrentVersionIsOld = True
-            ElseIf Val(RevNo) = Glb_Pub_RevNo Then
-                If Val(TokenNo) > Glb_Pub_TokenNo Then
-                    IfCurrentVersionIsOld = True
-                End If
-            End If
-        End If
 
     End Function
 End Module
