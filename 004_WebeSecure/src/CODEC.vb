@@ -37,7 +37,7 @@ Public Class CODEC
             Dim textEncoding As Encoding = Encoding.UTF8
             Return textEncoding.GetString(ms.ToArray)
         Catch ex As Exception
-            Return ex.Message
+            Return ""
         End Try
     End Function
     'Encrypt and Write
@@ -93,7 +93,7 @@ Public Class CODEC
             Dim textEncoding As Encoding = Encoding.UTF8
             Return textEncoding.GetString(ms.ToArray)
         Catch ex As Exception
-            Return ex.Message
+            Return ""
         End Try
     End Function
     ' Encrypt Login Password
@@ -131,7 +131,7 @@ Public Class CODEC
             Dim textEncoding As Encoding = Encoding.UTF8
             Return textEncoding.GetString(ms.ToArray)
         Catch ex As Exception
-            Return ex.Message
+            Return ""
         End Try
     End Function
     'for recurity key encryption

@@ -285,6 +285,7 @@ Public Class ENC
 
         If System.IO.File.Exists(inFileName) = False Then Exit Sub
         RemoveReadOnly(inFileName)
+        Dim outFile As System.IO.FileStream = Nothing
         Try
             Dim KEY(), IV() As Byte, LoginKey As String
             IV = {CType(&H12, Byte), CType(&H34, Byte), CType(&H56, Byte), CType(&H78, Byte), CType(&H90, Byte), CType(&HAB, Byte), CType(&HCD, Byte), CType(&HEF, Byte)}
@@ -294,9 +295,10 @@ Public Class ENC
             If LoginKey.Trim.Length = 0 Then Exit Sub
 
             KEY = System.Text.Encoding.UTF8.GetBytes(Left(CODEC.DecryptLoginPass(LoginKey), 8))
+            ReDim Preserve KEY(7)
 
             Dim inFile As New System.IO.FileStream(inFileName, System.IO.FileMode.Open, System.IO.FileAccess.Read)
-            Dim outFile As New System.IO.FileStream(inFileName & ".wes", System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.Write)
+            outFile = New System.IO.FileStream(inFileName & ".wes", System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.Write)
             outFile.SetLength(0)
 
             Dim Buffer(4096) As Byte
@@ -322,7 +324,14 @@ Public Class ENC
 
             DeleteByForce(inFileName, inFileName & ".wes")
         Catch ex As Exception
-
+            If Not outFile Is Nothing Then
+                Try
+                    outFile.Close()
+                Catch
+                End Try
+                DeleteByForceWithoutCondition(inFileName & ".wes")
+            End If
+            MsgBox("Encryption failed for the file '" & inFileName & "' !" & vbCrLf & vbCrLf & ex.Message, MsgBoxStyle.Exclamation, "Encryption Failed !")
         End Try
     End Sub
 
@@ -337,7 +346,8 @@ Public Class ENC
             LoginKey = GetLoginKey()
             If LoginKey.Trim.Length = 0 Then Return False
 
-            KEY = System.Text.Encoding.UTF8.GetBytes(Left(CODEC.DecryptLoginPass(LoginKey).Trim, 8))
+            KEY = System.Text.Encoding.UTF8.GetBytes(Left(CODEC.DecryptLoginPass(LoginKey), 8))
+            ReDim Preserve KEY(7)
 
             Dim inFile As New System.IO.FileStream(inFileName, System.IO.FileMode.Open, System.IO.FileAccess.Read)
             Dim outFile As New System.IO.FileStream(Left(inFileName, inFileName.Length - 4), System.IO.FileMode.OpenOrCreate, System.IO.FileAccess.Write)
@@ -383,7 +393,7 @@ Public Class ENC
             DeleteByForce(inFileName, Left(inFileName, inFileName.Length - 4))
 
         Catch ex As Exception
-
+            DecryptFileNew = False
         End Try
     End Function
     Public Shared Sub EncryptTheFile(ByVal FilePath As String)
@@ -462,7 +472,7 @@ Public Class ENC
         Dim str1() As String
         str1 = System.IO.Directory.GetDirectories(FolderPath)
         For i As Integer = 0 To str1.Length - 1
-            DecryptTheFolder(str1(i))
+            If Not DecryptTheFolder(str1(i)) Then DecryptTheFolder = False
         Next
 
 

@@ -208,8 +208,9 @@ Module mdl_Global
                                        "Encrypted File not Found !")
                                 Exit Sub
                             End If
-                            ENC.DecryptTheFile(Tuhins(0), False)
-                            RemoveEncFile(Left(objbin.Name, objbin.Name.Length - 4), Left(Tuhins(0), Tuhins(0).Length - 4))
+                            If ENC.DecryptTheFile(Tuhins(0), False) Then
+                                RemoveEncFile(Left(objbin.Name, objbin.Name.Length - 4), Left(Tuhins(0), Tuhins(0).Length - 4))
+                            End If
                             DoRefresh()
 
                         Case "encfolder"
@@ -219,9 +220,10 @@ Module mdl_Global
                             DoRefresh()
 
                         Case "decfolder"
-                            ENC.DecryptTheFolder(Tuhins(0))
-                            Dim objbin As New System.IO.DirectoryInfo(Tuhins(0))
-                            RemoveEncFolder(objbin.Name, Tuhins(0), ArrFSW)
+                            If ENC.DecryptTheFolder(Tuhins(0)) Then
+                                Dim objbin As New System.IO.DirectoryInfo(Tuhins(0))
+                                RemoveEncFolder(objbin.Name, Tuhins(0), ArrFSW)
+                            End If
                             DoRefresh()
 
                     End Select

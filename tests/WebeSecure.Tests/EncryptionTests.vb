@@ -76,4 +76,69 @@ Public Class EncryptionTests
         Assert.True(File.Exists(FileName & ".wes"))
         Assert.False(File.Exists(FileName))
     End Sub
+
+    <Theory>
+    <InlineData(" ActKey01")>
+    <InlineData("Key1")>
+    <InlineData("Schlüssel")>
+    Public Sub EncFileThenDecFileWorksWithALoginKeyWithSpacesShortOrAccented(ByVal LoginKey As String)
+        SaveLoginKey(CODEC.EncryptLoginPass(LoginKey))
+        Dim FileName As String = Path.Combine(Work, "note.txt")
+        File.WriteAllText(FileName, "Kept behind the e-Token.")
+
+        Dim Messages As List(Of String) = Answering(Sub()
+                                                       Main({FileName, "EncFile"})
+                                                       Assert.False(File.Exists(FileName))
+                                                       Main({FileName & ".wes", "DecFile"})
+                                                   End Sub)
+        Assert.Empty(Messages)
+        Assert.Equal("Kept behind the e-Token.", File.ReadAllText(FileName))
+        Assert.False(File.Exists(FileName & ".wes"))
+    End Sub
+
+    <Fact>
+    Public Sub AFailedEncryptionIsReportedAndLeavesTheFileAsItWas()
+        Dim FileName As String = Path.Combine(Work, "kept.txt")
+        File.WriteAllText(FileName, "Not encrypted.")
+        Directory.CreateDirectory(FileName & ".wes")
+        Assert.StartsWith("Encryption failed", Answering(Sub() ENC.EncryptTheFile(FileName)).Single())
+        Assert.Equal("Not encrypted.", File.ReadAllText(FileName))
+        Directory.Delete(FileName & ".wes")
+
+        ' A login key file that holds no saved key gives no key: nothing is decrypted from it.
+        Assert.Equal("", CODEC.DecryptString("Tom & Jerry"))
+        SaveLoginKey("Tom & Jerry")
+        Assert.StartsWith("Encryption failed", Answering(Sub() ENC.EncryptTheFile(FileName)).Single())
+        Assert.Equal("Not encrypted.", File.ReadAllText(FileName))
+        Assert.False(File.Exists(FileName & ".wes"))
+    End Sub
+
+    <Fact>
+    Public Sub AFailedDecryptionIsReportedAndTheWesStaysListed()
+        Dim FileName As String = Path.Combine(Work, "listed.txt")
+        Dim Folder As String = Path.Combine(Work, "folder")
+        File.WriteAllText(FileName, "Still encrypted.")
+        Directory.CreateDirectory(Path.Combine(Folder, "sub"))
+        File.WriteAllText(Path.Combine(Folder, "sub", "a.txt"), "Also still encrypted.")
+        Main({FileName, "EncFile"})
+        Main({Folder, "EncFolder"})
+        Try
+            ' A folder of the file's name stands where the decrypted file would be written.
+            Directory.CreateDirectory(FileName)
+            Assert.False(ENC.DecryptTheFile(FileName & ".wes"))
+            Directory.Delete(FileName)
+
+            SaveLoginKey(CODEC.EncryptLoginPass("OtherKey"))
+            Assert.Equal(2, Answering(Sub()
+                                          Main({FileName & ".wes", "DecFile"})
+                                          Main({Folder, "DecFolder"})
+                                      End Sub).Count)
+            Assert.True(File.Exists(FileName & ".wes"))
+            Assert.Contains("<Path>" & FileName & "</Path>", Data())
+            Assert.Contains("<Path>" & Folder & "</Path>", Data())
+        Finally
+            RemoveEncFile("listed.txt", FileName)
+            RemoveEncFolder("folder", Folder, ArrFSW)
+        End Try
+    End Sub
 End Class
