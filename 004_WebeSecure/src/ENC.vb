@@ -84,7 +84,7 @@ Public Class ENC
         'R = Application path   #5
 
         'Example2 (#5) :
-        '"C:\Program Files\WinRAR\WinRAR.exe ""%1"""
+        '"""C:\Program Files\WinRAR\WinRAR.exe"" ""%1"""
 
         Dim LngBuffer As Integer 'just like a BYREF in register!(you can access other variables via this variable by reg functions
         Dim RC As Integer
@@ -124,13 +124,13 @@ Public Class ENC
         '#2
         lpData = (ApplicationName)
         RC = RegCreateKey(HKEY_CLASSES_ROOT, lpSubKey, LngBuffer)            'Win9x Caution! #2' 2nd Create the FileExtension under classes root
-        RC = RegSetValue(LngBuffer, "WEB-e-TAX Encrypted File", REG_SZ, lpData, Nothing)
+        RC = RegSetValue(LngBuffer, "", REG_SZ, lpData, Nothing)
 
         '            'Step 3 - ==>
         '#1
         lpSubKey = (ApplicationName)
         '#2    '/<<SHOWS THE FILE PATH ON DOUBLE CLICK
-        lpData = (PathToExecute) & " %1" ' //Please goto top & view Example2(#5)
+        lpData = """" & (PathToExecute) & """ ""%1""" ' //Please goto top & view Example2(#5)
         '#3  '>>SHOWS THE FILE NAME ON DOUBLE CLICK ,YOU CAN WRITE WHATEVER U LIKE iN QUOTES
         RC = RegCreateKey(HKEY_CLASSES_ROOT, lpSubKey, LngBuffer)
         RC = RegSetValue(LngBuffer, "shell\open\command", REG_SZ, lpData, MAX_PATH)            'Win9x Caution! #3
