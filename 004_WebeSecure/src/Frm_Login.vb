@@ -157,9 +157,9 @@ Partial Public Class Frm_Login
             ShowToolTip(Txt_Pass2, TT, "Password Not Match !", "Please Re-enter new Password same as above !", CBalloonToolTip.ttIconType.TTIconWarning, CBalloonToolTip.ttStyleEnum.TTBalloon, True)
         Else
             If TokenPresent Then
-                ' Here any result other than -1 is taken as a successful login with the old
-                ' password. The old password is then passed again to SetNewPassword.
-                If ET.Login(txt_Password.Text.Trim, Slot_No) <> -1 Then
+                ' As in CheckLogin, only a return value of exactly 1 counts as a successful login
+                ' with the old password. The old password is then passed again to SetNewPassword.
+                If ET.Login(txt_Password.Text.Trim, Slot_No) = 1 Then
                     If ET.SetNewPassword(txt_Password.Text.Trim, Txt_Pass1.Text.Trim) <> -1 Then
                         ' The slot is logged out after SetNewPassword whatever its outcome. After
                         ' a success all three boxes are cleared, and after a failure they keep
