@@ -41,7 +41,9 @@ Public Class RegisterSoftware
                     Case Else
                         vKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(KeyPath, True)
                 End Select
+                Dim ParentKey As Microsoft.Win32.RegistryKey = vKey
                 vKey = vKey.CreateSubKey(KeyName)
+                ParentKey.Close()
             End If
             Return vKey
         Catch
@@ -91,7 +93,9 @@ Public Class RegisterSoftware
             Case Else
                 vKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(KeyPath, False)
         End Select
-        Return vKey.GetValue(vName)
+        If vKey Is Nothing Then Return Nothing
+        GetKeyValue = vKey.GetValue(vName)
+        vKey.Close()
     End Function
 
     Public Sub DeleteKey(ByVal vRootKey As RootKey, ByVal KeyPath As String)

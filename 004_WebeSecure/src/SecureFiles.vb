@@ -105,8 +105,9 @@ Public Class SecureLOG
 
         If ndl.Count > 0 Then
             For i As Integer = 0 To ndl.Count - 1
-                ' The comparison is exact, with case included.
-                If ndl(i).SelectSingleNode("FilePath").InnerText = FilePath Then
+                ' The match ignores case, as in IsFileOpenedByAnotherWEBeSECURE, so an entry saved
+                ' as "c:\a.txt" is removed for "C:\A.TXT".
+                If ndl(i).SelectSingleNode("FilePath").InnerText.ToLower = FilePath.ToLower Then
                     n(0).RemoveChild(ndl(i))
                 End If
             Next
@@ -148,10 +149,9 @@ Public Class SecureLOG
             doc.LoadXml(SecureFileRead(LogActivitiesPath))
 
             Dim n As XmlNode = doc.SelectSingleNode("ActLog")
-            ' ActDetails is inserted as markup, not escaped, and Now is written in the current
-            ' culture's date format. If the combined text is not well-formed, the assignment
-            ' throws and the entry is dropped without notice.
-            n.InnerXml = n.InnerXml & "<Activity><Details>" & ActDetails & "</Details><TimeStamp>" & Now & "</TimeStamp></Activity>"
+            ' ActDetails is escaped, so characters such as & and < keep the markup well-formed, and
+            ' Now is written in the current culture's date format.
+            n.InnerXml = n.InnerXml & "<Activity><Details>" & System.Security.SecurityElement.Escape(ActDetails) & "</Details><TimeStamp>" & Now & "</TimeStamp></Activity>"
 
             doc.Save(LogActivitiesPath)
 

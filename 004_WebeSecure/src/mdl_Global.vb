@@ -77,7 +77,11 @@ Module mdl_Global
         Dim GC As Graphics
         GC = Graphics.FromImage(graphicsrect)
         GC.FillRectangle(g, Cg)
+        GC.Dispose()
+        g.Dispose()
+        Dim OldImage As Image = FRM.BackgroundImage
         FRM.BackgroundImage = graphicsrect
+        If OldImage IsNot Nothing Then OldImage.Dispose()
     End Sub
     Public Sub DrawPanelBackGround(ByRef FRM As Panel, ByVal Color1 As Color, ByVal Color2 As Color, ByVal Angle As Integer)
         Dim graphicsrect As New Bitmap(FRM.Width, FRM.Height)
@@ -86,7 +90,11 @@ Module mdl_Global
         Dim GC As Graphics
         GC = Graphics.FromImage(graphicsrect)
         GC.FillRectangle(g, Cg)
+        GC.Dispose()
+        g.Dispose()
+        Dim OldImage As Image = FRM.BackgroundImage
         FRM.BackgroundImage = graphicsrect
+        If OldImage IsNot Nothing Then OldImage.Dispose()
     End Sub
 #End Region
 #Region "Show ToolTip"
@@ -154,7 +162,7 @@ Module mdl_Global
                     Try
                         Application.Run(New frm_Web_e_Secure())
                     Catch ex As Exception
-
+                        MsgBox(ex.Message, MsgBoxStyle.Critical, "WEB-e-SECURE")
                     End Try
                 End If
             End If
@@ -275,10 +283,10 @@ Module mdl_Global
         HH = Val(Left(STime, 2))
         TT = Val(HH) - 12
 
-        If TT < 1 Then
-            Return Str(HH) & ":" & Right(STime, 2) & " AM"
+        If TT < 0 Then
+            Return Str(If(HH = 0, 12, HH)) & ":" & Right(STime, 2) & " AM"
         Else
-            Return Str(HH - 12) & ":" & Right(STime, 2) & " PM"
+            Return Str(If(HH = 12, 12, HH - 12)) & ":" & Right(STime, 2) & " PM"
         End If
 
     End Function
