@@ -961,6 +961,8 @@ namespace WebESecureBar
                 {
                     WebESecureLink.directLogin = false;
                     WebESecureLink.loginElement le = WebESecureLink.directLE;
+                    if (WebESecureLink.getDomainFromURL(this.Explorer.LocationURL) != WebESecureLink.getDomainFromURL(le.siteUrl))
+                        return;
                     IHTMLDocument iDoc = (IHTMLDocument)this.Explorer.Document;
                     IHTMLElementCollection iHTMLInputs;
                     DispHTMLDocument htmlDoc = (DispHTMLDocument)iDoc;

@@ -70,11 +70,11 @@ namespace WebESecureBar.Tests
         }
 
         /// <summary>Keeps a profile in the computer's file or on the token, and the toolbar reloads its menu.</summary>
-        public void Save(string account, string user, string password, bool onToken)
+        public void Save(string account, string user, string password, bool onToken, string page = "login.html")
         {
             WebESecureLink.loginElement le = new WebESecureLink.loginElement
             {
-                accountName = account, siteUrl = Url + "login.html", userName = user, password = password,
+                accountName = account, siteUrl = Url + page, userName = user, password = password,
                 userNameField = "user", passwordField = "password", submitField = "login",
             };
             if (onToken) WebESecureLink.saveLoginAccountToToken(le); else WebESecureLink.saveLoginAccount(le);
@@ -182,7 +182,7 @@ namespace WebESecureBar.Tests
         }
     }
 
-    /// <summary>A login page on this machine: login.html, and any other page answers with the query it got in its title.</summary>
+    /// <summary>A login page on this machine (by the name localhost and by its address): login.html, and any other page answers with the query it got in its title.</summary>
     static class LoginSite
     {
         const string Login = "<html><head><title>Login</title></head><body><form action=\"welcome.html\" method=\"get\">" +
@@ -196,6 +196,7 @@ namespace WebESecureBar.Tests
             free.Stop();
             HttpListener listener = new HttpListener();
             listener.Prefixes.Add(url);
+            listener.Prefixes.Add(url.Replace("localhost", "127.0.0.1"));
             listener.Start();
             new Thread(() =>
             {

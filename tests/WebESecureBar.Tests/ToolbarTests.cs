@@ -53,6 +53,18 @@ namespace WebESecureBar.Tests
         }
 
         [Fact]
+        public void SavedLoginIsNotFilledOnAnotherDomain()
+        {
+            using (Bar bar = new Bar())
+            {
+                bar.Save("Mail", "alice", "wonder99", false, "welcome.html");
+                bar.Profile("Mail").DropDownItems[0].PerformClick();
+                Ui.Run(() => bar.Navigate(Bar.Url.Replace("localhost", "127.0.0.1") + "login.html"));
+                Assert.Equal("Login", bar.Browser.LocationName);
+            }
+        }
+
+        [Fact]
         public void ProfileIsEditedInItsStore()
         {
             using (Bar bar = new Bar())
