@@ -492,8 +492,8 @@ namespace WebESecureBar
 
                                     XmlDocument xd = new XmlDocument();
                                     // The data file is decrypted with the token serial as key; a
-                                    // failure here is swallowed by the per-profile catch, so that
-                                    // profile is silently left out.
+                                    // failure here is shown by the per-profile catch, and that
+                                    // profile is left out.
                                     xd.LoadXml(RegToken.CODEC.EncRead(WebESecureLink.webEsecurePath + "\\Meta\\Data\\" + WebESecureLink.TokenSerial, WebESecureLink.TokenSerial));
                                     XmlNodeList xd1Child = xd.SelectNodes("Token" + WebESecureLink.TokenSerial + "");
 
@@ -508,11 +508,14 @@ namespace WebESecureBar
                                         RegToken.CODEC.EncWrite(WebESecureLink.webEsecurePath + "\\Meta\\Data\\" + WebESecureLink.TokenSerial, xd.OuterXml, WebESecureLink.TokenSerial);
                                         Application.DoEvents();
                                     }
-                                    // In this handler any per-profile exception is ignored without
-                                    // a message, and Cntr is not advanced for that profile.
+                                    // A per-profile exception is shown by the catch below, and
+                                    // Cntr is not advanced for that profile.
                                     Cntr++;
                                 }
-                                catch { }
+                                catch (Exception ex)
+                                {
+                                    MessageBox.Show(ex.Message);
+                                }
                             }
                             MessageBox.Show("Restoration Completed !", "Succeeded", MessageBoxButtons.OK, MessageBoxIcon.Information);
                             lbl_RestoreStatus1.Text = "";
@@ -611,10 +614,13 @@ namespace WebESecureBar
                                     x.SelectSingleNode("Serial").InnerText = MaxRowNo.ToString();
                                     xListChild[0].InnerXml = xListChild[0].InnerXml + x.OuterXml; 
                                     // Only advanced after a successful append, so a profile that
-                                    // throws leaves no gap in the numbering.
+                                    // throws (its error is shown) leaves no gap in the numbering.
                                     MaxRowNo++;
                                 }
-                                catch { }
+                                catch (Exception ex)
+                                {
+                                    MessageBox.Show(ex.Message);
+                                }
                             }
                             Application.DoEvents();
                             // One delete and one create replace the store object with the document
@@ -698,12 +704,15 @@ namespace WebESecureBar
                                 try
                                 {
                                     // A profile lacking a Serial element throws, is skipped
-                                    // silently, and does not consume a number.
+                                    // with its error shown, and does not consume a number.
                                     x.SelectSingleNode("Serial").InnerText = MaxRowNo.ToString();
                                     xd1Child[0].InnerXml = xd1Child[0].InnerXml + x.OuterXml;
                                     MaxRowNo++;
                                 }
-                                catch { }
+                                catch (Exception ex)
+                                {
+                                    MessageBox.Show(ex.Message);
+                                }
                             }
                             Application.DoEvents();
                             // A single encrypted write stores all appended profiles together.

@@ -190,6 +190,27 @@ namespace WebESecureBar.Tests
         }
 
         [Fact]
+        public void ProfileThatFailsInVerifiedLocalRestoreIsReported()
+        {
+            using (Bar bar = new Bar())
+            {
+                RegToken.CODEC.EncWrite(Path.Combine(bar.Dir, Bar.RegID + ".WPB"), "<WebESecureBackUp><Login><Account>Mail</Account></Login></WebESecureBackUp>", "backup12");
+                var messages = Ui.Run(() => Ui.Click(bar.Toolbar, "mnu_Restore"), ("frm_Restore", f =>
+                {
+                    Ui.Field<FileDialog>(f, "cdLG").InitialDirectory = bar.Dir;
+                    Ui.Click(f, "btn_RestoreWebESecure");
+                    f.Close();
+                }), ("frm_Password", f =>
+                {
+                    Ui.Set(f, "txt_Password", "backup12");
+                    Ui.Click(f, "btn_OK");
+                }));
+                Assert.StartsWith("Object reference not set to an instance of an object", messages[0]);
+                Assert.Equal(new[] { "Restoration Completed !" }, messages.GetRange(1, messages.Count - 1));
+            }
+        }
+
+        [Fact]
         public void SavedSettingsAreReadBackByTheToolbar()
         {
             using (Bar bar = new Bar())
