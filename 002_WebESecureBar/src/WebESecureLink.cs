@@ -91,9 +91,9 @@ namespace WebESecureBar
         public static string IsRestrictAllSitesBy = "";
         
         /// <summary>
-        /// Function to check if a URL is one of restricted sites, returns -1 if not found, else returns the index
+        /// Function to check if a URL's host is one of restricted sites or under one, returns -1 if not found, else returns the index
         /// </summary>
-        /// <param name="thisURL">The URL for checking</param>
+        /// <param name="thisURL">The host name of the URL for checking</param>
         /// <returns></returns>
         public static int IsRestrictedSite(String thisURL)
         { 
@@ -107,7 +107,7 @@ namespace WebESecureBar
             {
                 currEntry = (string)E.Current;
                 currEntry = currEntry.ToLower();
-                if (thisURL.IndexOf(currEntry.ToLower()) >= 0)
+                if (thisURL == currEntry || thisURL.EndsWith("." + currEntry))
                     return index;
                 index++;
             }
@@ -127,7 +127,7 @@ namespace WebESecureBar
             {
                 currEntry = (string)E.Current;
                 currEntry = currEntry.ToLower();
-                if (thisURL.IndexOf(currEntry.ToLower()) >= 0)
+                if (thisURL == currEntry || thisURL.EndsWith("." + currEntry))
                     return index;
                 index++;
             }

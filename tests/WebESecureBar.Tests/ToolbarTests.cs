@@ -244,12 +244,16 @@ namespace WebESecureBar.Tests
                 {
                     bar.Navigate("login.html");
                     Assert.Equal("Restricted Page !", bar.Browser.LocationName);
+                    bar.Navigate("http://mylocalhost/");
+                    Assert.Equal("Cannot display the webpage", bar.Browser.LocationName);
                 });
                 Bar.WithSystemFile("WINSdx11.dll", path => File.WriteAllText(path, string.Format(restrictions, "true", "PDomains")), () =>
                 {
                     bar.Navigate("login.html");
                     Assert.Equal("Login", bar.Browser.LocationName);
                     bar.Navigate("http://blocked.example/");
+                    Assert.Equal("Internet is Blocked !", bar.Browser.LocationName);
+                    bar.Navigate("http://localhost.example/");
                     Assert.Equal("Internet is Blocked !", bar.Browser.LocationName);
                 });
             }
