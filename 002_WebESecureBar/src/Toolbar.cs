@@ -843,9 +843,11 @@ namespace WebESecureBar
         bool IsPageContainingPasswordField()
         {
             bool pageContainsPasswordField=false;
-            IHTMLDocument iDoc = (IHTMLDocument)this.Explorer.Document;
+            IHTMLDocument iDoc = this.Explorer.Document as IHTMLDocument;
             IHTMLElementCollection iHTMLInputs;
-            DispHTMLDocument htmlDoc = (DispHTMLDocument)iDoc;
+            DispHTMLDocument htmlDoc = iDoc as DispHTMLDocument;
+            if (htmlDoc == null)
+                return false;
             iHTMLInputs = htmlDoc.getElementsByTagName("Input");
             foreach (IHTMLInputElement iHTMLInput in iHTMLInputs)
             {
@@ -1254,9 +1256,11 @@ namespace WebESecureBar
             if (WebESecureLink.IsTokenPresent)
             {
                 hasPassword = false;
-                HDoc = (IHTMLDocument)this.Explorer.Document;
+                HDoc = this.Explorer.Document as IHTMLDocument;
                 IHTMLElementCollection iHTMLInputs;
-                DispHTMLDocument htmlDoc = (DispHTMLDocument)HDoc;
+                DispHTMLDocument htmlDoc = HDoc as DispHTMLDocument;
+                if (htmlDoc == null)
+                    return;
                 iHTMLInputs = htmlDoc.getElementsByTagName("Input");
                 String UN = "";
                 String PW = "";
