@@ -66,7 +66,7 @@ namespace WebESecureBar
             [PreserveSig()]
             HRESULT Load(UCOMIStream pstm);
             [PreserveSig()]
-            HRESULT Save([MarshalAs(UnmanagedType.Bool)] UCOMIStream pstm, [MarshalAs(UnmanagedType.Bool)] bool fClearDirty);
+            HRESULT Save(UCOMIStream pstm, [MarshalAs(UnmanagedType.Bool)] bool fClearDirty);
             [PreserveSig()]
             HRESULT GetSizeMax([In, Out, MarshalAs(UnmanagedType.U8)] ref long pcbSize);
             [PreserveSig()]
@@ -1406,6 +1406,7 @@ namespace WebESecureBar
                 {
                     mdl_frm_AccountManagement = new frm_AccountManagement();
                     mdl_frm_AccountManagement.ShowDialog();
+                    mdl_frm_AccountManagement.Dispose();
                     readAccounts();
                 }
                 else
@@ -1416,6 +1417,7 @@ namespace WebESecureBar
                     {
                         mdl_frm_AccountManagement = new frm_AccountManagement();
                         mdl_frm_AccountManagement.ShowDialog();
+                        mdl_frm_AccountManagement.Dispose();
                         readAccounts();
                     }
                 }

@@ -329,6 +329,9 @@ namespace WebESecureBar
             System.Drawing.Drawing2D.LinearGradientBrush grdBrush = new System.Drawing.Drawing2D.LinearGradientBrush(rect, Color1, Color2, Angle);
             System.Drawing.Graphics g = System.Drawing.Graphics.FromImage(bmp);
             g.FillRectangle(grdBrush, rect);
+            g.Dispose();
+            grdBrush.Dispose();
+            if (FRM.BackgroundImage != null) FRM.BackgroundImage.Dispose();
             FRM.BackgroundImage = bmp;
         }
 
@@ -361,10 +364,12 @@ namespace WebESecureBar
         {
             ET.GetTokenInfo(Slot_No);
 
-            int MaxRowNo = GetMaxRowNo();
+            int MaxRowNo = 1;
             createTokenSiteExcludeLoginFolders();
             XmlDocument _xmldoc = new XmlDocument();
             _xmldoc.LoadXml(RegToken.CODEC.EncRead(webEsecurePath + "\\Meta\\Data\\Ign" + TokenSerial, TokenSerial));
+            foreach (XmlNode serial in _xmldoc.SelectNodes("Token" + TokenSerial + "/Login/Serial"))
+                MaxRowNo = Math.Max(MaxRowNo, Convert.ToInt32(serial.InnerText) + 1);
             XmlNodeList nodes = _xmldoc.SelectNodes("Token" + TokenSerial + "");
             XmlNode _currNode = nodes[0];
             _currNode.InnerXml = nodes[0].InnerXml +

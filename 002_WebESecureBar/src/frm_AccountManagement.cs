@@ -54,6 +54,7 @@ namespace WebESecureBar
 			{
 				if ( components != null )
 					components.Dispose();
+				mdl_frm_wait.Dispose();
 			}
 			base.Dispose( disposing );
 		}
@@ -405,6 +406,7 @@ namespace WebESecureBar
 					mdl_frm_EditAccount=new frm_EditAccount();
 					mdl_frm_EditAccount.GetData(le);
 					mdl_frm_EditAccount.ShowDialog();
+					mdl_frm_EditAccount.Dispose();
 					// Both lists are reloaded because the edit form may have changed either store.
 					loadAccounts();
 					loadAccountsEToken();
@@ -413,6 +415,7 @@ namespace WebESecureBar
 				{
 					mdl_frm_TokenLogin=new frm_TokenLogin();
 					mdl_frm_TokenLogin.ShowDialog();
+					mdl_frm_TokenLogin.Dispose();
 					// Checked again because the login dialog can close without a login, in which
 					// case nothing is edited.
 					if(WebESecureLink.IsLoggedIn)
@@ -420,6 +423,7 @@ namespace WebESecureBar
 						mdl_frm_EditAccount=new frm_EditAccount();
 						mdl_frm_EditAccount.GetData(le);
 						mdl_frm_EditAccount.ShowDialog();
+						mdl_frm_EditAccount.Dispose();
 						loadAccounts();
 						loadAccountsEToken();
 					}
@@ -484,6 +488,7 @@ namespace WebESecureBar
 					{
 						mdl_frm_TokenLogin=new frm_TokenLogin();
 						mdl_frm_TokenLogin.ShowDialog();
+						mdl_frm_TokenLogin.Dispose();
 						if(WebESecureLink.IsLoggedIn)
 						{
 							mdl_frm_wait.Show();Application.DoEvents();

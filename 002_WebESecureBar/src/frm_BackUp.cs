@@ -149,6 +149,7 @@ namespace WebESecureBar
 			WebESecureLink.PasswordGiven="";
 			mdl_frm_Password.GetPassword(true);
 			mdl_frm_Password.ShowDialog();
+			mdl_frm_Password.Dispose();
 
 			if (WebESecureLink.PasswordGiven.Trim().Length < 8)
 				return;
@@ -191,6 +192,7 @@ namespace WebESecureBar
 			WebESecureLink.PasswordGiven="";
 			mdl_frm_Password.GetPassword(true);
 			mdl_frm_Password.ShowDialog();
+			mdl_frm_Password.Dispose();
 
 			if (WebESecureLink.PasswordGiven.Trim().Length < 8)
 				return;

@@ -242,7 +242,7 @@ namespace WebESecureBar
 			[PreserveSig]
 			HRESULT Load(UCOMIStream pstm);
 			[PreserveSig]
-			HRESULT Save([MarshalAs(UnmanagedType.Bool)] UCOMIStream pstm, [MarshalAs(UnmanagedType.Bool)] bool fClearDirty);
+			HRESULT Save(UCOMIStream pstm, [MarshalAs(UnmanagedType.Bool)] bool fClearDirty);
 			[PreserveSig]
 			HRESULT GetSizeMax([In, Out, MarshalAs(UnmanagedType.U8)] ref long pcbSize);
 			[PreserveSig]
