@@ -445,8 +445,8 @@ Module mdl_BasicFunctions
     ''' <summary>
     ''' Runs every due entry in PendingSchedule.xml. Entries ending in Path3, Path1 or Path2 back up
     ''' per-user mail or address-book folders for each name in UserArray. Any other entry backs up
-    ''' its own file or folder. Each entry is then deleted from the file, and missing scheduled
-    ''' items are reported.
+    ''' its own file or folder. Each due entry is then deleted from the file, entries not yet due
+    ''' stay, and missing scheduled items are reported.
     ''' </summary>
     Public Sub TakePendingBackup()
         TakingPendingBackup = True
@@ -454,7 +454,7 @@ Module mdl_BasicFunctions
         Dim FolderName As String = ""
         Dim newdate As Date
         If IO.File.Exists(Application.StartupPath & "\Config\PendingSchedule.xml") Then
-            ' Duplicate paths are removed and the rows renumbered before loading, so the Nodes6
+            ' Duplicate entries are removed and the rows renumbered before loading, so the Nodes6
             ' list below reflects the cleaned file.
             CheckDuplicateEntry()
             Dim Flag = 0
@@ -702,17 +702,20 @@ Zolaz2:
                                 End If
                             End If
                         Catch ez As Exception
-
+                            MsgBox(ez.Message, MsgBoxStyle.Exclamation, "BackUp Error")
                         End Try
                     End If
-' The removal below runs for every entry whether or not it was due. A backup failure caught per
-' entry still reaches this point, so one bad entry does not stop the others.
+' The removal below runs for every due entry, and an entry not yet due stays for a later pass. A
+' backup failure caught per entry is shown and still reaches this point, so one bad entry does
+' not stop the others.
 Zolaz3:
                     'Now Delete Entry From PendingSchedule
-                    XD3.SelectSingleNode("Schedules").RemoveChild(Nodes6.Item(i))
-                    ' The file is saved after each removal, so entries already handled are gone
-                    ' from disk even if a later entry throws into the outer Catch.
-                    XD3.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
+                    If newdate1 <= newdate Then
+                        XD3.SelectSingleNode("Schedules").RemoveChild(Nodes6.Item(i))
+                        ' The file is saved after each removal, so entries already handled are gone
+                        ' from disk even if a later entry throws into the outer Catch.
+                        XD3.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
+                    End If
                 Next
                 ' Runs only when the whole loop finishes without an exception reaching the outer
                 ' Catch. It warns through the same tray icon used for progress.
@@ -748,9 +751,9 @@ Zolaz3:
         Return RowNo + 1
     End Function
     ''' <summary>
-    ''' Keeps only the last entry for each exact Path text. It records the No of every entry that
-    ''' has a later twin, removes all entries carrying those Nos, renumbers the rest from 1 and
-    ''' saves. PendingSchedule.xml must already exist.
+    ''' Keeps only the last entry for each exact Path, OnDay and OnTime text. It records the No of
+    ''' every entry that has a later twin, removes all entries carrying those Nos, renumbers the
+    ''' rest from 1 and saves. PendingSchedule.xml must already exist.
     ''' </summary>
     Private Sub CheckDuplicateEntry()
         'First Delete Duplicate
@@ -762,9 +765,10 @@ Zolaz3:
         Dim i, j As Integer
         For i = 0 To Nodes6.Count - 1
             For j = i + 1 To Nodes6.Count - 1
-                ' Three entries with the same path and Nos 1, 2, 3 compare as pairs (1,2), (1,3)
-                ' and (2,3). Nos 1 and 2 are marked and only the entry numbered 3 survives.
-                If Nodes6.Item(i).SelectSingleNode("Path").InnerText = Nodes6.Item(j).SelectSingleNode("Path").InnerText Then
+                ' Three entries with the same path, day and time and Nos 1, 2, 3 compare as pairs
+                ' (1,2), (1,3) and (2,3). Nos 1 and 2 are marked and only the entry numbered 3
+                ' survives. The same path at another time is another entry.
+                If Nodes6.Item(i).SelectSingleNode("Path").InnerText = Nodes6.Item(j).SelectSingleNode("Path").InnerText And Nodes6.Item(i).SelectSingleNode("OnDay").InnerText = Nodes6.Item(j).SelectSingleNode("OnDay").InnerText And Nodes6.Item(i).SelectSingleNode("OnTime").InnerText = Nodes6.Item(j).SelectSingleNode("OnTime").InnerText Then
                     If Not (AR.Contains(Nodes6.Item(i).SelectSingleNode("No").InnerText)) Then
                         AR.Add(Nodes6.Item(i).SelectSingleNode("No").InnerText)
                     End If

@@ -109,6 +109,29 @@ Public Class BackupTests
         Assert.StartsWith(Backups, History().Single())
     End Sub
 
+    ''' <summary>
+    ''' The entries of PendingSchedule.xml, as "OnTime" texts.
+    ''' </summary>
+    Private Function Queued() As List(Of String)
+        Dim Doc As New Xml.XmlDocument
+        Doc.Load(ConfigDir & "/PendingSchedule.xml")
+        Return Doc.SelectNodes("Schedules/Schedule/OnTime").Cast(Of Xml.XmlNode).Select(Function(N) N.InnerText).ToList()
+    End Function
+
+    <Fact>
+    Public Sub QueuedTimesLaterTodayStayQueuedUntilTheirMinute()
+        Dim Backups As String = Path.Combine(Work, "backups")
+        Directory.CreateDirectory(Backups)
+        If Now.Hour = 23 AndAlso Now.Minute >= 56 Then Threading.Thread.Sleep((60 - Now.Minute) * 60000)
+        WriteSchedules(Backups, "11:58 PM", Source)
+        File.WriteAllText(ConfigDir & "/Config.xml", File.ReadAllText(ConfigDir & "/Config.xml").Replace("</TimeVal>", "</TimeVal><TimeVal>11:59 PM</TimeVal>"))
+        lbl_Clock_Text = "12:00 AM"
+        Assert.Equal(2, CheckPendingSchedule())
+        TakePendingBackup()
+        Assert.Equal({"11:58 PM", "11:59 PM"}, Queued())
+        Assert.Empty(Directory.GetFileSystemEntries(Backups))
+    End Sub
+
     <Fact>
     Public Sub DeletedPathsListsAMissingFolderAndNotAnExistingFile()
         WriteSchedules(Work, "09:00 AM", Path.Combine(Source, "a.txt"), Path.Combine(Work, "gone"), Source)
