@@ -404,7 +404,7 @@ NextWeeklyTime:
                     ElseIf mdl_ScheduleType_Back = "Monthly" Then
                         ' OnDay is read with Val, so an empty or missing number gives 0 and never
                         ' matches; 31 matches only in months that have a 31st.
-                        If Now.Day = Val(XN.Item(I).SelectSingleNode("OnDay").InnerText) Then
+                        If Now.Day = Val(XN.Item(I).SelectSingleNode("OnDay")?.InnerText) Then
                             For I2 = 0 To XNx.Count - 1
                                 If XNx.Item(I2).InnerXml = lbl_Clock_Text Then
 

@@ -280,9 +280,9 @@ Module mdl_BasicFunctions
                         End If
                     ElseIf mdl_ScheduleType_Back = "Monthly" Then
                         ' Val turns the stored OnDay text into a number. "15" matches only on the
-                        ' 15th, and a value larger than the month's length never matches that
-                        ' month.
-                        If Now.Day = Val(Nodes.Item(Idx).SelectSingleNode("OnDay").InnerText) Then
+                        ' 15th, a value larger than the month's length never matches that month,
+                        ' and a missing OnDay gives 0, which never matches.
+                        If Now.Day = Val(Nodes.Item(Idx).SelectSingleNode("OnDay")?.InnerText) Then
                             For Time = 0 To Nodes1.Count - 1
                                 If ConvertTime(Nodes1.Item(Time).InnerXml) > ConvertTime(lbl_Clock_Text) Then
                                     PendingScheduleRowNo = GetLastRowNo("PendingSchedule")

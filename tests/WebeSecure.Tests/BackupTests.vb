@@ -133,6 +133,19 @@ Public Class BackupTests
     End Sub
 
     <Fact>
+    Public Sub AMonthlyScheduleWithoutOnDayLeavesTheNextScheduleToRun()
+        Dim Backups As String = Path.Combine(Work, "backups")
+        Directory.CreateDirectory(Backups)
+        WriteSchedules(Backups, "09:00 AM", Source, Source)
+        File.WriteAllText(ConfigDir & "/Config.xml", File.ReadAllText(ConfigDir & "/Config.xml").Replace("<Type>Daily</Type>", "<Type>Monthly</Type>").Replace("<No>2</No><Type>Monthly</Type>", "<No>2</No><Type>Daily</Type>"))
+        lbl_Clock_Text = "12:00 AM"
+        Assert.Equal(1, CheckPendingSchedule())
+        lbl_Clock_Text = "09:00 AM"
+        Assert.Empty(Answering(Sub() DoBackUp(NotifyIconX1)))
+        Assert.Equal("second", File.ReadAllText(Directory.GetFiles(Backups, "b.txt", SearchOption.AllDirectories).Single()))
+    End Sub
+
+    <Fact>
     Public Sub DeletedPathsListsAMissingFolderAndNotAnExistingFile()
         WriteSchedules(Work, "09:00 AM", Path.Combine(Source, "a.txt"), Path.Combine(Work, "gone"), Source)
         Dim Frm As New Frm_DeletedPath
