@@ -521,8 +521,9 @@ Module mdl_BasicFunctions
                                         End If
                                         ' Builds a 12-hour time label. At 17:05 this gives "05:05
                                         ' PM", then "05-05-PM" after the replacements. Hour 12
-                                        ' keeps "12" with PM, and hour 0 gives "00" with AM.
-                                        Dim PaHaya As String = IIf(Now.Hour > 12, IIf((Now.Hour - 12) < 10, "0" & (Now.Hour - 12), Now.Hour - 12), IIf((Now.Hour < 10), "0" & Now.Hour, Now.Hour)) & ":" & IIf((Now.Minute < 10), "0" & Now.Minute, Now.Minute) & " " & IIf(Now.Hour >= 12, "PM", "AM")
+                                        ' keeps "12" with PM, and hour 0 gives "12" with AM, as
+                                        ' the schedules' times write it.
+                                        Dim PaHaya As String = IIf(Now.Hour > 12, IIf((Now.Hour - 12) < 10, "0" & (Now.Hour - 12), Now.Hour - 12), IIf(Now.Hour = 0, 12, IIf((Now.Hour < 10), "0" & Now.Hour, Now.Hour))) & ":" & IIf((Now.Minute < 10), "0" & Now.Minute, Now.Minute) & " " & IIf(Now.Hour >= 12, "PM", "AM")
                                         PaHaya = PaHaya.Replace(":", "-")
                                         PaHaya = PaHaya.Replace(" ", "-")
                                         If Not System.IO.Directory.Exists(BackPath1 & "\" & PaHaya) Then
@@ -574,7 +575,7 @@ Zolaz:
                                         If Not System.IO.Directory.Exists(BackPath1) Then
                                             System.IO.Directory.CreateDirectory(BackPath1)
                                         End If
-                                        Dim PaHaya As String = IIf(Now.Hour > 12, IIf((Now.Hour - 12) < 10, "0" & (Now.Hour - 12), Now.Hour - 12), IIf((Now.Hour < 10), "0" & Now.Hour, Now.Hour)) & ":" & IIf((Now.Minute < 10), "0" & Now.Minute, Now.Minute) & " " & IIf(Now.Hour >= 12, "PM", "AM")
+                                        Dim PaHaya As String = IIf(Now.Hour > 12, IIf((Now.Hour - 12) < 10, "0" & (Now.Hour - 12), Now.Hour - 12), IIf(Now.Hour = 0, 12, IIf((Now.Hour < 10), "0" & Now.Hour, Now.Hour))) & ":" & IIf((Now.Minute < 10), "0" & Now.Minute, Now.Minute) & " " & IIf(Now.Hour >= 12, "PM", "AM")
                                         PaHaya = PaHaya.Replace(":", "-")
                                         PaHaya = PaHaya.Replace(" ", "-")
                                         If Not System.IO.Directory.Exists(BackPath1 & "\" & PaHaya) Then
@@ -614,7 +615,7 @@ Zolaz1:
                                         If Not System.IO.Directory.Exists(BackPath1) Then
                                             System.IO.Directory.CreateDirectory(BackPath1)
                                         End If
-                                        Dim PaHaya As String = IIf(Now.Hour > 12, IIf((Now.Hour - 12) < 10, "0" & (Now.Hour - 12), Now.Hour - 12), IIf((Now.Hour < 10), "0" & Now.Hour, Now.Hour)) & ":" & IIf((Now.Minute < 10), "0" & Now.Minute, Now.Minute) & " " & IIf(Now.Hour >= 12, "PM", "AM")
+                                        Dim PaHaya As String = IIf(Now.Hour > 12, IIf((Now.Hour - 12) < 10, "0" & (Now.Hour - 12), Now.Hour - 12), IIf(Now.Hour = 0, 12, IIf((Now.Hour < 10), "0" & Now.Hour, Now.Hour))) & ":" & IIf((Now.Minute < 10), "0" & Now.Minute, Now.Minute) & " " & IIf(Now.Hour >= 12, "PM", "AM")
                                         PaHaya = PaHaya.Replace(":", "-")
                                         PaHaya = PaHaya.Replace(" ", "-")
                                         If Not System.IO.Directory.Exists(BackPath1 & "\" & PaHaya) Then
@@ -663,7 +664,7 @@ Zolaz2:
                                 ElseIf (System.IO.Directory.Exists(txt_BackUpPath_Text.Trim)) Then
                                     BackPath1 = txt_BackUpPath_Text.Trim
                                 End If
-                                Dim PaHaya As String = IIf(Now.Hour > 12, IIf((Now.Hour - 12) < 10, "0" & (Now.Hour - 12), Now.Hour - 12), IIf((Now.Hour < 10), "0" & Now.Hour, Now.Hour)) & ":" & IIf((Now.Minute < 10), "0" & Now.Minute, Now.Minute) & " " & IIf(Now.Hour >= 12, "PM", "AM")
+                                Dim PaHaya As String = IIf(Now.Hour > 12, IIf((Now.Hour - 12) < 10, "0" & (Now.Hour - 12), Now.Hour - 12), IIf(Now.Hour = 0, 12, IIf((Now.Hour < 10), "0" & Now.Hour, Now.Hour))) & ":" & IIf((Now.Minute < 10), "0" & Now.Minute, Now.Minute) & " " & IIf(Now.Hour >= 12, "PM", "AM")
                                 PaHaya = PaHaya.Replace(":", "-")
                                 PaHaya = PaHaya.Replace(" ", "-")
                                 ' Generic backups go to <backup folder>\<d-m-yyyy>\<time>\<item
