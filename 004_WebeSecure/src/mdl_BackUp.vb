@@ -273,12 +273,13 @@ Module mdl_BackUp
                                         Folder = Strings.Right(Folder, Len(Folder) - InStrRev(Folder, "\")).ToLower
                                         TakeTemplatesBackup(Folder, XNx.Item(I2).InnerXml, XN.Item(I).SelectSingleNode("BackPath").InnerXml)
                                         ' After a mail backup the normal copy below is skipped for
-                                        ' this time entry; if the check throws, the empty Catch
-                                        ' lets the schedule fall through to a normal backup.
+                                        ' this time entry; if the check or the mail backup throws,
+                                        ' the error is shown and this time entry ends there.
                                         GoTo NextDailyTime
                                     End If
                                 Catch ex As Exception
-
+                                    MsgBox(ex.Message, MsgBoxStyle.Exclamation, "BackUp Error")
+                                    GoTo NextDailyTime
                                 End Try
 
                                 Dim BackFolder As String = ""
@@ -363,7 +364,8 @@ NextDailyTime:
                                             GoTo NextWeeklyTime
                                         End If
                                     Catch ex As Exception
-
+                                        MsgBox(ex.Message, MsgBoxStyle.Exclamation, "BackUp Error")
+                                        GoTo NextWeeklyTime
                                     End Try
 
                                     Dim BackFolder As String = ""
@@ -419,7 +421,8 @@ NextWeeklyTime:
                                             GoTo NextMonthlyTime
                                         End If
                                     Catch ex As Exception
-
+                                        MsgBox(ex.Message, MsgBoxStyle.Exclamation, "BackUp Error")
+                                        GoTo NextMonthlyTime
                                     End Try
 
                                     Dim BackFolder As String = ""
@@ -540,7 +543,7 @@ NextSchedule:
     ''' Backs up one kind of mail or address-book folder for every user in UserArray into a per-user
     ''' subfolder under the dated time folder. Each user is handled on its own: a missing or
     ''' unreadable folder skips that user only, while an error thrown by TakeBackUp goes up to
-    ''' DoBackUp's handler.
+    ''' DoBackUp, which shows it.
     ''' </summary>
     Public Sub TakeTemplatesBackup(ByVal TemplateName As String, ByVal CTime As String, ByVal BackupPath As String)
         Dim FolderName As Scripting.Folder
