@@ -194,7 +194,7 @@ Module mdl_BasicFunctions
     ''' </summary>
     Public Sub DoRefresh()
         Try
-            IO.File.Create(Application.StartupPath + "\refresh")
+            IO.File.Create(Application.StartupPath + "\refresh").Close()
         Catch
         End Try
     End Sub
