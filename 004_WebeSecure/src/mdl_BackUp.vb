@@ -271,7 +271,7 @@ Module mdl_BackUp
                                         ' express", "address book" or "outlook", which selects the
                                         ' matching branch in TakeTemplatesBackup.
                                         Folder = Strings.Right(Folder, Len(Folder) - InStrRev(Folder, "\")).ToLower
-                                        TakeTemplatesBackup(Folder, XNx.Item(I2).InnerXml, XN.Item(I).SelectSingleNode("BackPath").InnerXml)
+                                        TakeTemplatesBackup(Folder, XNx.Item(I2).InnerXml, XN.Item(I).SelectSingleNode("BackPath").InnerText)
                                         ' After a mail backup the normal copy below is skipped for
                                         ' this time entry; if the check or the mail backup throws,
                                         ' the error is shown and this time entry ends there.
@@ -283,14 +283,14 @@ Module mdl_BackUp
                                 End Try
 
                                 Dim BackFolder As String = ""
-                                mdl_FolderName_Back = XN.Item(I).SelectSingleNode("Path").InnerXml
+                                mdl_FolderName_Back = XN.Item(I).SelectSingleNode("Path").InnerText
                                 IsFile = False
                                 If Directory.Exists(mdl_FolderName_Back.Trim) = False Then
                                     ' A path that is neither a folder nor a file skips all
                                     ' remaining times of this schedule by jumping to NextSchedule.
                                     If File.Exists(mdl_FolderName_Back.Trim) = False Then GoTo NextSchedule Else IsFile = True
                                 End If
-                                BackFolder = XN.Item(I).SelectSingleNode("BackPath").InnerXml
+                                BackFolder = XN.Item(I).SelectSingleNode("BackPath").InnerText
                                 ' The No text is converted to Integer here; a non-numeric value
                                 ' throws into the outer Catch.
                                 mdl_RowNo_Back = XN.Item(I).SelectSingleNode("No").InnerXml
@@ -360,7 +360,7 @@ NextDailyTime:
                                                 Or IIf(Folder.Length > Path2.Length, IIf(Strings.Right(Folder, Path2.Length) = Path2, True, False), False) _
                                                 Or IIf(Folder.Length > Path3.Length, IIf(Strings.Right(Folder, Path3.Length) = Path3, True, False), False)) = True Then
                                             Folder = Strings.Right(Folder, Len(Folder) - InStrRev(Folder, "\")).ToLower
-                                            TakeTemplatesBackup(Folder, XNx.Item(I2).InnerXml, XN.Item(I).SelectSingleNode("BackPath").InnerXml)
+                                            TakeTemplatesBackup(Folder, XNx.Item(I2).InnerXml, XN.Item(I).SelectSingleNode("BackPath").InnerText)
                                             GoTo NextWeeklyTime
                                         End If
                                     Catch ex As Exception
@@ -369,11 +369,11 @@ NextDailyTime:
                                     End Try
 
                                     Dim BackFolder As String = ""
-                                    mdl_FolderName_Back = XN.Item(I).SelectSingleNode("Path").InnerXml
+                                    mdl_FolderName_Back = XN.Item(I).SelectSingleNode("Path").InnerText
                                     ' Weekly schedules do not test for a single file, so any Path
                                     ' that is not an existing folder skips the whole schedule.
                                     If Directory.Exists(mdl_FolderName_Back.Trim) = False Then GoTo NextSchedule
-                                    BackFolder = XN.Item(I).SelectSingleNode("BackPath").InnerXml
+                                    BackFolder = XN.Item(I).SelectSingleNode("BackPath").InnerText
                                     mdl_RowNo_Back = XN.Item(I).SelectSingleNode("No").InnerXml
                                     Dim Path As String = ""
                                     If Directory.Exists(BackFolder.Trim) = True Then
@@ -417,7 +417,7 @@ NextWeeklyTime:
                                                 Or IIf(Folder.Length > Path2.Length, IIf(Strings.Right(Folder, Path2.Length) = Path2, True, False), False) _
                                                 Or IIf(Folder.Length > Path3.Length, IIf(Strings.Right(Folder, Path3.Length) = Path3, True, False), False)) = True Then
                                             Folder = Strings.Right(Folder, Len(Folder) - InStrRev(Folder, "\")).ToLower
-                                            TakeTemplatesBackup(Folder, XNx.Item(I2).InnerXml, XN.Item(I).SelectSingleNode("BackPath").InnerXml)
+                                            TakeTemplatesBackup(Folder, XNx.Item(I2).InnerXml, XN.Item(I).SelectSingleNode("BackPath").InnerText)
                                             GoTo NextMonthlyTime
                                         End If
                                     Catch ex As Exception
@@ -426,9 +426,9 @@ NextWeeklyTime:
                                     End Try
 
                                     Dim BackFolder As String = ""
-                                    mdl_FolderName_Back = XN.Item(I).SelectSingleNode("Path").InnerXml
+                                    mdl_FolderName_Back = XN.Item(I).SelectSingleNode("Path").InnerText
                                     If Directory.Exists(mdl_FolderName_Back.Trim) = False Then GoTo NextSchedule
-                                    BackFolder = XN.Item(I).SelectSingleNode("BackPath").InnerXml
+                                    BackFolder = XN.Item(I).SelectSingleNode("BackPath").InnerText
                                     mdl_RowNo_Back = XN.Item(I).SelectSingleNode("No").InnerXml
                                     Dim Path As String = ""
                                     If Directory.Exists(BackFolder.Trim) = True Then
@@ -500,7 +500,7 @@ NextSchedule:
             Xd.Load(Application.StartupPath & "\Config\BackPath.xml")
             Dim XN As Xml.XmlNodeList = Xd.SelectNodes("Root/BackUpPath")
             For I = 0 To XN.Count - 1
-                txt_BackUpPath_Text = XN.Item(I).InnerXml
+                txt_BackUpPath_Text = XN.Item(I).InnerText
             Next
         End If
 
@@ -511,7 +511,7 @@ NextSchedule:
             Xd.Load(Application.StartupPath & "\Config\AutoBackPath.xml")
             Dim XN As Xml.XmlNodeList = Xd.SelectNodes("Root/AutoBackUpPath")
             For I = 0 To XN.Count - 1
-                txt_AutoBackUpPath_Text = XN.Item(I).InnerXml
+                txt_AutoBackUpPath_Text = XN.Item(I).InnerText
             Next
         End If
 

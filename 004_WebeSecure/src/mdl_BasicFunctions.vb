@@ -88,9 +88,9 @@ Module mdl_BasicFunctions
         Dim XDTemp As New XmlDocument
         XDTemp.Load(Application.StartupPath & "\Meta\Data.xml")
         Dim Node As XmlNode = XDTemp.SelectSingleNode("Enc")
-        ' The name and path are spliced in as markup, not escaped text, so the whole InnerXml is
-        ' re-parsed. A name containing XML special characters makes this assignment throw.
-        Node.InnerXml = Node.InnerXml & "<ItemFile><File>" & FileName & "</File><Path>" & FilePath & "</Path></ItemFile>"
+        ' The name and path are escaped as they are spliced in, so a name holding "&" or "<" is
+        ' kept as text when the whole InnerXml is re-parsed.
+        Node.InnerXml = Node.InnerXml & "<ItemFile><File>" & System.Security.SecurityElement.Escape(FileName) & "</File><Path>" & System.Security.SecurityElement.Escape(FilePath) & "</Path></ItemFile>"
         XDTemp.AppendChild(Node)
         XDTemp.Save(Application.StartupPath & "\Meta\Data.xml")
     End Sub
@@ -122,7 +122,7 @@ Module mdl_BasicFunctions
         Dim XDTemp As New XmlDocument
         XDTemp.Load(Application.StartupPath & "\Meta\Data.xml")
         Dim Node As XmlNode = XDTemp.SelectSingleNode("Enc")
-        Node.InnerXml = Node.InnerXml & "<Item><Folder>" & FolderName & "</Folder><Path>" & FolderPath & "</Path></Item>"
+        Node.InnerXml = Node.InnerXml & "<Item><Folder>" & System.Security.SecurityElement.Escape(FolderName) & "</Folder><Path>" & System.Security.SecurityElement.Escape(FolderPath) & "</Path></Item>"
         XDTemp.AppendChild(Node)
         XDTemp.Save(Application.StartupPath & "\Meta\Data.xml")
     End Sub
@@ -332,7 +332,7 @@ Module mdl_BasicFunctions
                                     ' The address-book entry keeps the user's Application Data
                                     ' path. TakePendingBackup recognises it by the ending Path1,
                                     ' not by this full path.
-                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Application Data\Microsoft\Address Book" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Windows Address Book BackUp" & "</BackPath><OnDay>" & PendingScheduleDay() & "</OnDay><OnTime>05:00 PM</OnTime></Schedule>"
+                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & System.Security.SecurityElement.Escape(PF & "\Documents and Settings\" & Environment.UserName & "\Application Data\Microsoft\Address Book") & "</Path><BackPath>" & System.Security.SecurityElement.Escape(txt_BackUpPath_Text & "\Windows Address Book BackUp") & "</BackPath><OnDay>" & PendingScheduleDay() & "</OnDay><OnTime>05:00 PM</OnTime></Schedule>"
                                     XD2.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
                                     Flag = Flag + 1
                                 End If
@@ -343,7 +343,7 @@ Module mdl_BasicFunctions
                                 If Nodes3.InnerText = "1" Then
                                     PendingScheduleRowNo = GetLastRowNo("PendingSchedule")
                                     Nodes2 = XD2.SelectNodes("Schedules")
-                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Identities\" & CurrentUser & "\Microsoft\Outlook Express" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Outlook Express BackUp" & "</BackPath><OnDay>" & PendingScheduleDay() & "</OnDay><OnTime>05:05 PM</OnTime></Schedule>"
+                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & System.Security.SecurityElement.Escape(PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Identities\" & CurrentUser & "\Microsoft\Outlook Express") & "</Path><BackPath>" & System.Security.SecurityElement.Escape(txt_BackUpPath_Text & "\Outlook Express BackUp") & "</BackPath><OnDay>" & PendingScheduleDay() & "</OnDay><OnTime>05:05 PM</OnTime></Schedule>"
                                     XD2.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
                                     Flag = Flag + 1
                                 End If
@@ -354,7 +354,7 @@ Module mdl_BasicFunctions
                                 If Nodes3.InnerText = "1" Then
                                     PendingScheduleRowNo = GetLastRowNo("PendingSchedule")
                                     Nodes2 = XD2.SelectNodes("Schedules")
-                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Microsoft\Outlook" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Microsoft Outlook BackUp" & "</BackPath><OnDay>" & PendingScheduleDay() & "</OnDay><OnTime>05:10 PM</OnTime></Schedule>"
+                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & System.Security.SecurityElement.Escape(PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Microsoft\Outlook") & "</Path><BackPath>" & System.Security.SecurityElement.Escape(txt_BackUpPath_Text & "\Microsoft Outlook BackUp") & "</BackPath><OnDay>" & PendingScheduleDay() & "</OnDay><OnTime>05:10 PM</OnTime></Schedule>"
                                     XD2.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
                                     Flag = Flag + 1
                                 End If
@@ -373,7 +373,7 @@ Module mdl_BasicFunctions
                                 If Nodes3.InnerText = "1" Then
                                     PendingScheduleRowNo = GetLastRowNo("PendingSchedule")
                                     Nodes2 = XD2.SelectNodes("Schedules")
-                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Identities\" & CurrentUser & "\Microsoft\Outlook Express" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Outlook Express BackUp" & "</BackPath><OnDay>" & PendingScheduleDay() & "</OnDay><OnTime>05:05 PM</OnTime></Schedule>"
+                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & System.Security.SecurityElement.Escape(PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Identities\" & CurrentUser & "\Microsoft\Outlook Express") & "</Path><BackPath>" & System.Security.SecurityElement.Escape(txt_BackUpPath_Text & "\Outlook Express BackUp") & "</BackPath><OnDay>" & PendingScheduleDay() & "</OnDay><OnTime>05:05 PM</OnTime></Schedule>"
                                     XD2.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
                                     Flag = Flag + 1
                                 End If
@@ -384,7 +384,7 @@ Module mdl_BasicFunctions
                                 If Nodes3.InnerText = "1" Then
                                     PendingScheduleRowNo = GetLastRowNo("PendingSchedule")
                                     Nodes2 = XD2.SelectNodes("Schedules")
-                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Microsoft\Outlook" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Microsoft Outlook BackUp" & "</BackPath><OnDay>" & PendingScheduleDay() & "</OnDay><OnTime>05:10 PM</OnTime></Schedule>"
+                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & System.Security.SecurityElement.Escape(PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Microsoft\Outlook") & "</Path><BackPath>" & System.Security.SecurityElement.Escape(txt_BackUpPath_Text & "\Microsoft Outlook BackUp") & "</BackPath><OnDay>" & PendingScheduleDay() & "</OnDay><OnTime>05:10 PM</OnTime></Schedule>"
                                     XD2.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
                                     Flag = Flag + 1
                                 End If
@@ -403,7 +403,7 @@ Module mdl_BasicFunctions
                                 If Nodes3.InnerText = "1" Then
                                     PendingScheduleRowNo = GetLastRowNo("PendingSchedule")
                                     Nodes2 = XD2.SelectNodes("Schedules")
-                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Microsoft\Outlook" & "</Path><BackPath>" & txt_BackUpPath_Text & "\Microsoft Outlook BackUp" & "</BackPath><OnDay>" & PendingScheduleDay() & "</OnDay><OnTime>05:10 PM</OnTime></Schedule>"
+                                    Nodes2(0).InnerXml = Nodes2(0).InnerXml & "<Schedule><No>" & PendingScheduleRowNo & "</No><Path>" & System.Security.SecurityElement.Escape(PF & "\Documents and Settings\" & Environment.UserName & "\Local Settings\Application Data\Microsoft\Outlook") & "</Path><BackPath>" & System.Security.SecurityElement.Escape(txt_BackUpPath_Text & "\Microsoft Outlook BackUp") & "</BackPath><OnDay>" & PendingScheduleDay() & "</OnDay><OnTime>05:10 PM</OnTime></Schedule>"
                                     XD2.Save(Application.StartupPath & "\Config\PendingSchedule.xml")
                                     Flag = Flag + 1
                                 End If
@@ -495,7 +495,7 @@ Module mdl_BasicFunctions
                             FullPath = ""
                             ' The stored path is lowercased before the suffix tests, so the suffix
                             ' it is compared with has to be lowercase to match.
-                            FullPath = Nodes6.Item(i).SelectSingleNode("Path").InnerXml.ToLower
+                            FullPath = Nodes6.Item(i).SelectSingleNode("Path").InnerText.ToLower
                             ' An entry counts as the Outlook kind only when its path is longer
                             ' than Path3 and ends with it. An exact match with no prefix falls
                             ' through to the later branches.
@@ -644,7 +644,7 @@ Zolaz2:
                                 ' original case is kept here, because only the suffix tests used
                                 ' the lowercased copy.
                                 Dim IsFile As Boolean = False
-                                mdl_FolderName_Back = Nodes6.Item(i).SelectSingleNode("Path").InnerXml
+                                mdl_FolderName_Back = Nodes6.Item(i).SelectSingleNode("Path").InnerText
                                 ' If the path is neither a folder nor a file, the entry is not
                                 ' backed up. The jump goes straight to the removal step, so the
                                 ' entry still leaves the pending list.
@@ -658,7 +658,7 @@ Zolaz2:
                                 ' The entry's own BackPath is preferred and the global backup root
                                 ' is the fallback. If neither folder exists, BackPath1 keeps the
                                 ' empty value set at the top of the loop.
-                                BackPath = Nodes6.Item(i).SelectSingleNode("BackPath").InnerXml
+                                BackPath = Nodes6.Item(i).SelectSingleNode("BackPath").InnerText
                                 If (System.IO.Directory.Exists(BackPath.Trim)) Then
                                     BackPath1 = BackPath.Trim
                                 ElseIf (System.IO.Directory.Exists(txt_BackUpPath_Text.Trim)) Then

@@ -342,8 +342,8 @@ Module mdl_OutlookBackUp
                             xmlNodeList(0).InnerXml = xmlNodeList(0).InnerXml & _
                                                             "<Schedule>" & _
                                                              "<No>" & LastRowNo & "</No>" & _
-                                                             "<Path>" & mdl_FolderName_Back & "</Path>" & _
-                                                             "<BackPath>" & newFolderFullName & "</BackPath>" & _
+                                                             "<Path>" & System.Security.SecurityElement.Escape(mdl_FolderName_Back) & "</Path>" & _
+                                                             "<BackPath>" & System.Security.SecurityElement.Escape(newFolderFullName) & "</BackPath>" & _
                                                              "<OnDay>" & PendingScheduleDay() & "</OnDay>" & _
                                                              "<OnTime>05:10 PM</OnTime>" & _
                                                              "</Schedule>"

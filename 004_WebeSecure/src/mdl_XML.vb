@@ -87,11 +87,11 @@ Module mdl_XML
                 strR = strR & "	<FileType>"
                 ' Subitem 0 is the item's own text and becomes the extension; subitem 1 is the
                 ' details column.
-                strR = strR & "		<Ext>" & LVWItem.SubItems.Item(0).Text & "</Ext>" & vbNewLine
+                strR = strR & "		<Ext>" & System.Security.SecurityElement.Escape(LVWItem.SubItems.Item(0).Text) & "</Ext>" & vbNewLine
                 ' Boolean.ToString gives "True" or "False", which both loaders compare without
                 ' regard to case.
                 strR = strR & "		<Checked>" & LVWItem.Checked.ToString & "</Checked>" & vbNewLine
-                strR = strR & "		<Details>" & LVWItem.SubItems.Item(1).Text & "</Details>" & vbNewLine
+                strR = strR & "		<Details>" & System.Security.SecurityElement.Escape(LVWItem.SubItems.Item(1).Text) & "</Details>" & vbNewLine
                 strR = strR & "	</FileType>" & vbNewLine
             End If
         Next
@@ -435,7 +435,7 @@ Module mdl_XML
                 Directory.CreateDirectory(txt_BackUpPath_Text)
             End If
 
-            srrWrite.WriteLine("<Root><BackUpPath>" & txt_BackUpPath_Text & "</BackUpPath></Root>")
+            srrWrite.WriteLine("<Root><BackUpPath>" & System.Security.SecurityElement.Escape(txt_BackUpPath_Text) & "</BackUpPath></Root>")
             srrWrite.Close()
         End If
 
@@ -449,7 +449,7 @@ Module mdl_XML
                 Directory.CreateDirectory(txt_AutoBackUpPath_Text)
             End If
 
-            srrWrite.WriteLine("<Root><AutoBackUpPath>" & txt_AutoBackUpPath_Text & "</AutoBackUpPath></Root>")
+            srrWrite.WriteLine("<Root><AutoBackUpPath>" & System.Security.SecurityElement.Escape(txt_AutoBackUpPath_Text) & "</AutoBackUpPath></Root>")
             srrWrite.Close()
         End If
 

@@ -85,7 +85,7 @@ Public Class BackupTests
     Private Sub WriteSchedules(ByVal Backups As String, ByVal Clock As String, ByVal ParamArray Paths() As String)
         If Directory.Exists(ConfigDir) Then Directory.Delete(ConfigDir, True)
         Directory.CreateDirectory(ConfigDir)
-        File.WriteAllText(ConfigDir & "/Config.xml", "<Schedules>" & String.Concat(Paths.Select(Function(P, N) "<Schedule><No>" & N + 1 & "</No><Type>Daily</Type><Path>" & P & "</Path><BackPath>" & Backups & "</BackPath><Times><TimeVal>" & Clock & "</TimeVal></Times></Schedule>")) & "</Schedules>")
+        File.WriteAllText(ConfigDir & "/Config.xml", "<Schedules>" & String.Concat(Paths.Select(Function(P, N) "<Schedule><No>" & N + 1 & "</No><Type>Daily</Type><Path>" & System.Security.SecurityElement.Escape(P) & "</Path><BackPath>" & Backups & "</BackPath><Times><TimeVal>" & Clock & "</TimeVal></Times></Schedule>")) & "</Schedules>")
     End Sub
 
     <Fact>
@@ -143,6 +143,24 @@ Public Class BackupTests
         lbl_Clock_Text = "09:00 AM"
         Assert.Empty(Answering(Sub() DoBackUp(NotifyIconX1)))
         Assert.Equal("second", File.ReadAllText(Directory.GetFiles(Backups, "b.txt", SearchOption.AllDirectories).Single()))
+    End Sub
+
+    <Fact>
+    Public Sub AFolderNamedTomAndJerryIsBackedUpAtItsMinuteAndFromTheQueue()
+        Dim Folder As String = Path.Combine(Work, "Tom & Jerry"), AtMinute As String = Path.Combine(Work, "at"), FromQueue As String = Path.Combine(Work, "queued")
+        Directory.CreateDirectory(Folder) : Directory.CreateDirectory(AtMinute) : Directory.CreateDirectory(FromQueue)
+        File.WriteAllText(Path.Combine(Folder, "c.txt"), "third")
+        WriteSchedules(AtMinute, "09:00 AM", Folder)
+        lbl_Clock_Text = "09:00 AM"
+        DoBackUp(NotifyIconX1)
+        Assert.Equal("third", File.ReadAllText(Directory.GetFiles(AtMinute, "c.txt", SearchOption.AllDirectories).Single()))
+
+        If Now.Hour = 0 AndAlso Now.Minute = 0 Then Threading.Thread.Sleep((61 - Now.Second) * 1000)
+        WriteSchedules(FromQueue, Now.ToString("hh:mm tt", Globalization.CultureInfo.InvariantCulture), Folder)
+        lbl_Clock_Text = "12:00 AM"
+        Assert.Equal(1, CheckPendingSchedule())
+        TakePendingBackup()
+        Assert.Equal("third", File.ReadAllText(Directory.GetFiles(FromQueue, "c.txt", SearchOption.AllDirectories).Single()))
     End Sub
 
     <Fact>

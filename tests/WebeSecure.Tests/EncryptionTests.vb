@@ -62,6 +62,35 @@ Public Class EncryptionTests
         Assert.DoesNotContain(Folder, Data())
     End Sub
 
+    ''' <summary>
+    ''' The File or Folder and Path texts of the Data.xml records of that kind.
+    ''' </summary>
+    Private Shared Function Records(ByVal Kind As String, ByVal Name As String) As List(Of String)
+        Dim Doc As New Xml.XmlDocument
+        Doc.Load(Application.StartupPath & "/Meta/Data.xml")
+        Return Doc.SelectNodes("Enc/" & Kind).Cast(Of Xml.XmlNode).Select(Function(N) N.SelectSingleNode(Name).InnerText & "|" & N.SelectSingleNode("Path").InnerText).ToList()
+    End Function
+
+    <Fact>
+    Public Sub AFileAndAFolderNamedTomAndJerryAreRecordedAndRemoved()
+        Dim FileName As String = Path.Combine(Work, "Tom & Jerry.txt"), Folder As String = Path.Combine(Work, "Tom & Jerry")
+        File.WriteAllText(FileName, "first")
+        Directory.CreateDirectory(Folder)
+        File.WriteAllText(Path.Combine(Folder, "a.txt"), "second")
+
+        Main({FileName, "EncFile"})
+        Main({Folder, "EncFolder"})
+        Assert.Contains("Tom & Jerry.txt|" & FileName, Records("ItemFile", "File"))
+        Assert.Contains("Tom & Jerry|" & Folder, Records("Item", "Folder"))
+
+        Main({FileName & ".wes", "DecFile"})
+        Main({Folder, "DecFolder"})
+        Assert.Equal("first", File.ReadAllText(FileName))
+        Assert.Equal("second", File.ReadAllText(Path.Combine(Folder, "a.txt")))
+        Assert.DoesNotContain(Records("ItemFile", "File"), Function(R) R.Contains(Work))
+        Assert.DoesNotContain(Records("Item", "Folder"), Function(R) R.Contains(Work))
+    End Sub
+
     <Fact>
     Public Sub AWrongLoginKeyFailsTheDecryptionAndKeepsTheWes()
         Dim FileName As String = Path.Combine(Work, "secret.txt")
