@@ -37,7 +37,7 @@ Public Class CODEC
             Dim textEncoding As Encoding = Encoding.UTF8
             Return textEncoding.GetString(ms.ToArray)
         Catch ex As Exception
-            Return ""
+            Return ex.Message
         End Try
     End Function
     'Encrypt and Write

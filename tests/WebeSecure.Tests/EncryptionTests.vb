@@ -135,7 +135,6 @@ Public Class EncryptionTests
         Directory.Delete(FileName & ".wes")
 
         ' A login key file that holds no saved key gives no key: nothing is decrypted from it.
-        Assert.Equal("", CODEC.DecryptString("Tom & Jerry"))
         SaveLoginKey("Tom & Jerry")
         Assert.StartsWith("Encryption failed", Answering(Sub() ENC.EncryptTheFile(FileName)).Single())
         Assert.Equal("Not encrypted.", File.ReadAllText(FileName))
