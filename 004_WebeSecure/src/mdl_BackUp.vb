@@ -182,11 +182,9 @@ Module mdl_BackUp
     ''' alert minutes. It can be called many times in that minute and still shows the balloon once.
     ''' </summary>
     Public Sub CheckLogAlertString()
-        ' Builds a 12-hour "hh:mm AM/PM" string by hand: at 16:00 the hour is over 12, so 16 - 12
-        ' = 4 is padded to "04" and the result is "04:00 PM"; at 12:00 the hour is not over 12, so
-        ' it stays "12" and gets PM; at 0:00 the hour is written 12 and gets AM.
-        Dim Str As String = IIf(Now.Hour > 12, IIf(Now.Hour - 12 < 10, "0" & Now.Hour - 12, Now.Hour - 12), IIf(Now.Hour = 0, 12, IIf(Now.Hour < 10, "0" & Now.Hour, Now.Hour))) & ":"
-        Str = Str & IIf(Now.Minute < 10, "0" & Now.Minute, Now.Minute) & " " & IIf(Now.Hour >= 12, "PM", "AM")
+        ' A 12-hour "hh:mm AM/PM" string: 16:00 gives "04:00 PM", 12:00 gives "12:00 PM" and 0:00
+        ' gives "12:00 AM".
+        Dim Str As String = Now.ToString("hh:mm tt", Globalization.CultureInfo.InvariantCulture)
 
         If Str = "12:00 PM" Or Str = "12:00 AM" Or Str = "04:00 PM" Or Str = "04:00 AM" Then
             ' Global_CheckLogAlert latches for the rest of the alert minute so later calls skip

@@ -519,11 +519,10 @@ Module mdl_BasicFunctions
                                         If Not System.IO.Directory.Exists(BackPath1) Then
                                             System.IO.Directory.CreateDirectory(BackPath1)
                                         End If
-                                        ' Builds a 12-hour time label. At 17:05 this gives "05:05
-                                        ' PM", then "05-05-PM" after the replacements. Hour 12
-                                        ' keeps "12" with PM, and hour 0 gives "12" with AM, as
-                                        ' the schedules' times write it.
-                                        Dim PaHaya As String = IIf(Now.Hour > 12, IIf((Now.Hour - 12) < 10, "0" & (Now.Hour - 12), Now.Hour - 12), IIf(Now.Hour = 0, 12, IIf((Now.Hour < 10), "0" & Now.Hour, Now.Hour))) & ":" & IIf((Now.Minute < 10), "0" & Now.Minute, Now.Minute) & " " & IIf(Now.Hour >= 12, "PM", "AM")
+                                        ' The 12-hour time label, written as the schedules' times
+                                        ' are: at 17:05 this gives "05:05 PM", then "05-05-PM"
+                                        ' after the replacements; hour 0 is "12" with AM.
+                                        Dim PaHaya As String = Now.ToString("hh:mm tt", Globalization.CultureInfo.InvariantCulture)
                                         PaHaya = PaHaya.Replace(":", "-")
                                         PaHaya = PaHaya.Replace(" ", "-")
                                         If Not System.IO.Directory.Exists(BackPath1 & "\" & PaHaya) Then
@@ -575,7 +574,7 @@ Zolaz:
                                         If Not System.IO.Directory.Exists(BackPath1) Then
                                             System.IO.Directory.CreateDirectory(BackPath1)
                                         End If
-                                        Dim PaHaya As String = IIf(Now.Hour > 12, IIf((Now.Hour - 12) < 10, "0" & (Now.Hour - 12), Now.Hour - 12), IIf(Now.Hour = 0, 12, IIf((Now.Hour < 10), "0" & Now.Hour, Now.Hour))) & ":" & IIf((Now.Minute < 10), "0" & Now.Minute, Now.Minute) & " " & IIf(Now.Hour >= 12, "PM", "AM")
+                                        Dim PaHaya As String = Now.ToString("hh:mm tt", Globalization.CultureInfo.InvariantCulture)
                                         PaHaya = PaHaya.Replace(":", "-")
                                         PaHaya = PaHaya.Replace(" ", "-")
                                         If Not System.IO.Directory.Exists(BackPath1 & "\" & PaHaya) Then
@@ -615,7 +614,7 @@ Zolaz1:
                                         If Not System.IO.Directory.Exists(BackPath1) Then
                                             System.IO.Directory.CreateDirectory(BackPath1)
                                         End If
-                                        Dim PaHaya As String = IIf(Now.Hour > 12, IIf((Now.Hour - 12) < 10, "0" & (Now.Hour - 12), Now.Hour - 12), IIf(Now.Hour = 0, 12, IIf((Now.Hour < 10), "0" & Now.Hour, Now.Hour))) & ":" & IIf((Now.Minute < 10), "0" & Now.Minute, Now.Minute) & " " & IIf(Now.Hour >= 12, "PM", "AM")
+                                        Dim PaHaya As String = Now.ToString("hh:mm tt", Globalization.CultureInfo.InvariantCulture)
                                         PaHaya = PaHaya.Replace(":", "-")
                                         PaHaya = PaHaya.Replace(" ", "-")
                                         If Not System.IO.Directory.Exists(BackPath1 & "\" & PaHaya) Then
@@ -664,7 +663,7 @@ Zolaz2:
                                 ElseIf (System.IO.Directory.Exists(txt_BackUpPath_Text.Trim)) Then
                                     BackPath1 = txt_BackUpPath_Text.Trim
                                 End If
-                                Dim PaHaya As String = IIf(Now.Hour > 12, IIf((Now.Hour - 12) < 10, "0" & (Now.Hour - 12), Now.Hour - 12), IIf(Now.Hour = 0, 12, IIf((Now.Hour < 10), "0" & Now.Hour, Now.Hour))) & ":" & IIf((Now.Minute < 10), "0" & Now.Minute, Now.Minute) & " " & IIf(Now.Hour >= 12, "PM", "AM")
+                                Dim PaHaya As String = Now.ToString("hh:mm tt", Globalization.CultureInfo.InvariantCulture)
                                 PaHaya = PaHaya.Replace(":", "-")
                                 PaHaya = PaHaya.Replace(" ", "-")
                                 ' Generic backups go to <backup folder>\<d-m-yyyy>\<time>\<item
