@@ -12,23 +12,20 @@ Public Class RegisterCOM
     End Sub
 
     Private Sub btn_Register_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btn_Register.Click
-        Dim sys32Path As String = ""
-        Dim dllPath As String = ""
         ' windir gives the Windows folder, and each nested check appends one more path level.
-        sys32Path = Environment.GetEnvironmentVariable("windir")
+        Dim windowsPath As String = Environment.GetEnvironmentVariable("windir")
 
-        If Directory.Exists(sys32Path & "\Microsoft.NET") Then
-            If Directory.Exists(sys32Path & "\Microsoft.NET\Framework") Then
-                If Directory.Exists(sys32Path & "\Microsoft.NET\Framework\v2.0.50727") Then
+        If Directory.Exists(windowsPath & "\Microsoft.NET") Then
+            If Directory.Exists(windowsPath & "\Microsoft.NET\Framework") Then
+                If Directory.Exists(windowsPath & "\Microsoft.NET\Framework\v2.0.50727") Then
                     If File.Exists(Application.StartupPath & "\WebESecureBar.dll") Then
-                        ' sys32Path is reused to hold Regasm's path; the DLL's path is quoted so
-                        ' spaces survive.
-                        sys32Path = sys32Path & "\Microsoft.NET\Framework\v2.0.50727\Regasm.exe"
+                        ' The DLL's path is quoted so spaces survive.
+                        Dim regasmPath As String = windowsPath & "\Microsoft.NET\Framework\v2.0.50727\Regasm.exe"
                         Me.PictureBox1.Visible = True
                         Try
                             ' The form waits until Regasm exits; an exception or Regasm's error
                             ' exit code selects the failure text.
-                            Dim Regasm As Process = Process.Start(New ProcessStartInfo(sys32Path, """" & Application.StartupPath & "\WebESecureBar.dll"" /codebase") With {.WindowStyle = ProcessWindowStyle.Hidden})
+                            Dim Regasm As Process = Process.Start(New ProcessStartInfo(regasmPath, """" & Application.StartupPath & "\WebESecureBar.dll"" /codebase") With {.WindowStyle = ProcessWindowStyle.Hidden})
                             Regasm.WaitForExit()
                             If Regasm.ExitCode <> 0 Then Throw New ApplicationException("Regasm exited with code " & Regasm.ExitCode)
                             Me.lbl_Reg.Text = "Registration process completed sucessfully."
