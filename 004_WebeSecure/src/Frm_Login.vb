@@ -18,15 +18,11 @@ Partial Public Class Frm_Login
     ''' </summary>
     Dim TT As New CBalloonToolTip
 
-    Dim glb_Pri_tempFlag_Bool1 As Boolean = False
-    Dim glb_Pri_tempFlag_Bool2 As Boolean = False
-    Dim glb_Pri_tempFlag_Bool3 As Boolean = False
-
 #Region "**Functions**"
 
     Private Sub txt_Password_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txt_Password.KeyDown
         ' Pressing Enter in the password box runs the same check as the Login button.
-        If e.KeyCode = Keys.Enter Or e.KeyCode = Keys.Enter Then
+        If e.KeyCode = Keys.Enter Then
             CheckLogin()
         End If
     End Sub
