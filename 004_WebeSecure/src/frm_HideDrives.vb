@@ -9,25 +9,6 @@
 ''' </summary>
 Public Class frm_HideDrives
 
-#Region "APIs"
-    Private Declare Function SystemParametersInfo Lib "user32" Alias "SystemParametersInfoA" (ByVal uAction As Integer, ByVal uParam As Integer, ByRef lpvParam As Object, ByVal fuWinIni As Integer) As Integer
-    Private Declare Function SendMessage Lib "user32" Alias "SendMessageA" (ByVal hwnd As Integer, ByVal wMsg As Integer, ByVal wParam As Integer, ByVal lParam As Object) As Integer
-    Private Const SPIF_SENDWININICHANGE = 2
-    Private Const SPIF_UPDATEINIFILE = 1
-    Private Const HWND_BROADCAST = &HFFFF&
-    Private Const WM_SETTINGCHANGE = &H1A
-#End Region
-
-    Private PopHide As Boolean = False
-    Private Notify As Boolean = False
-
-    Private hours As Integer
-    Private mins As Integer
-    Private seconds As Integer
-
-    Private setHours As Integer
-    Private setMins As Integer
-
     ' Lock entries and hidden letters of drives with no row, such as an unplugged disk; Apply keeps them.
     Private AbsentLocks As String = ""
     Private AbsentDrives As New ArrayList
