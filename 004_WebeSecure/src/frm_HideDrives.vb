@@ -110,20 +110,20 @@ Public Class frm_HideDrives
     End Function
 
     Private Sub LoadMask()
-        Dim MaxDrive As Integer = 0
+        Dim NoDrivesMask As Integer
         Dim RegKey As Microsoft.Win32.RegistryKey
         RegKey = Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software\Microsoft\Windows\CurrentVersion\Policies\Explorer")
         ' NoDrives holds the same bitmask that MakeDriveMask builds. A missing value reads as 0,
         ' which leaves every row unticked.
-        MaxDrive = RegKey.GetValue("NoDrives", 0) 'Returns 0 if not found
+        NoDrivesMask = RegKey.GetValue("NoDrives", 0) 'Returns 0 if not found
         RegKey.Close()
 
         AR.Clear()
         ' Strips the highest set bit on each pass and records its letter. For example, 12 gives
         ' "D" (bit 8) and then "C" (bit 4), and the loop stops at 0.
-        Do Until MaxDrive = 0
-            AR.Add(GetMaxDrive(MaxDrive))
-            MaxDrive = MaxDrive - GetMaxDriveID(MaxDrive)
+        Do Until NoDrivesMask = 0
+            AR.Add(GetMaxDrive(NoDrivesMask))
+            NoDrivesMask = NoDrivesMask - GetMaxDriveID(NoDrivesMask)
         Loop
 
         'Mark Restricted/UNRestricted
