@@ -247,8 +247,7 @@ Public Class frm_AutoBackUpLog
                 End If
             Else
                 If System.IO.File.Exists(lvwit.SubItems(1).Text) Then
-                    Dim pathfolder As String = ""
-                    pathfolder = GetFileParent(lvwit.SubItems(1).Text)
+                    Dim pathfolder As String = GetFileParent(lvwit.SubItems(1).Text)
                     If System.IO.Directory.Exists(pathfolder) Then
                         shl.Open(pathfolder)
                     Else
