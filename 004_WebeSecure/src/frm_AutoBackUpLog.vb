@@ -296,10 +296,10 @@ Public Class frm_AutoBackUpLog
 
     ''' <summary>
     ''' Re-reads the file from disk rather than using the list. It removes every History node whose
-    ''' No equals RowIndex from the first AutoBackUpHistory element, then writes the whole file
+    ''' No equals EntryNo from the first AutoBackUpHistory element, then writes the whole file
     ''' back. The comparison converts the No text to a number, so "7" matches 7.
     ''' </summary>
-    Private Sub RemoveLogEntry(ByVal RowIndex As Integer)
+    Private Sub RemoveLogEntry(ByVal EntryNo As Integer)
         If System.IO.File.Exists(Application.StartupPath & "\Log\AutoBackUpLog" & GetSelectedMonthYearVal() & ".xml") = False Then Exit Sub
         Dim xmldoc As New System.Xml.XmlDocument
         xmldoc.XmlResolver = Nothing
@@ -310,7 +310,7 @@ Public Class frm_AutoBackUpLog
         xmlRoot = xmldoc.SelectNodes("AutoBackUpHistory")
         Dim I As Integer
         For I = 0 To xmlnod.Count - 1
-            If xmlnod.Item(I).SelectSingleNode("No").InnerText = RowIndex Then
+            If xmlnod.Item(I).SelectSingleNode("No").InnerText = EntryNo Then
                 xmlRoot.Item(0).RemoveChild(xmlnod.Item(I))
             End If
         Next
