@@ -96,7 +96,7 @@ Public Class frm_AutoBackUpLog
     ''' </summary>
     Private Sub LoadLogHistory()
         Dim fs = New FileSystemObject
-        Dim fsfdr As Folder
+        Dim BackupFolder As Folder
         Me.LVW_Log.Items.Clear()
         If System.IO.File.Exists(Application.StartupPath & "\Log\AutoBackUpLog" & GetSelectedMonthYearVal() & ".xml") = False Then Exit Sub
         Dim xmldoc As New System.Xml.XmlDocument
@@ -136,8 +136,8 @@ Public Class frm_AutoBackUpLog
                             ' on columns 6 and 7. If reading the folder size fails, "Error" fills
                             ' column 7.
                             Try
-                                fsfdr = fs.GetFolder(xmlnod.Item(I).SelectSingleNode("BackPath").InnerXml)
-                                lvwitem.SubItems.Add(GetSize(fsfdr.Size))
+                                BackupFolder = fs.GetFolder(xmlnod.Item(I).SelectSingleNode("BackPath").InnerXml)
+                                lvwitem.SubItems.Add(GetSize(BackupFolder.Size))
                             Catch ex As Exception
                                 lvwitem.SubItems.Add("Error")
                             End Try
