@@ -44,7 +44,7 @@ Public Class frm_IERestrict
             Dim XD As XmlDocument
             Dim NL As XmlNodeList
             Dim N As XmlNode
-            Dim N1 As XmlNode
+            Dim TokenIDNode As XmlNode
             Dim LVI As ListViewItem
             XD = New XmlDocument
             ' With no resolver, the document cannot pull in external DTDs or entities while it
@@ -63,16 +63,16 @@ Public Class frm_IERestrict
                     ' turned off again; the token test below can turn the permission controls off.
                     chk_BlockInternet.Checked = True
                     Btn_UpdateSetttings.Enabled = False
-                    N1 = XD.SelectSingleNode("IE/BlockAll/TokenID")
+                    TokenIDNode = XD.SelectSingleNode("IE/BlockAll/TokenID")
                     ' The stored ID is lowercased before the comparison, but CurrentTokenRegID is
                     ' used as it is.
-                    If N1.InnerText.ToLower <> Mdl_TokenInfo.CurrentTokenRegID Then
+                    If TokenIDNode.InnerText.ToLower <> Mdl_TokenInfo.CurrentTokenRegID Then
                         chk_BlockInternet.Enabled = False
                         EnablePermission(False)
                         ' When block-all belongs to another token, the checkbox and the permission
                         ' controls are locked, and this label names the owning ID.
-                        lbl_InternetRestrictedBy.Text = "Restricted by E-Token of RegID " + N1.InnerText.ToLower
-                        BlockAllTokenID = N1.InnerText
+                        lbl_InternetRestrictedBy.Text = "Restricted by E-Token of RegID " + TokenIDNode.InnerText.ToLower
+                        BlockAllTokenID = TokenIDNode.InnerText
                     End If
                 Else
                     chk_BlockInternet.Checked = False
