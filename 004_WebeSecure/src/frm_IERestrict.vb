@@ -13,12 +13,6 @@ Imports System.IO
 ''' </summary>
 Public Class frm_IERestrict
 
-    ''' <summary>
-    ''' Every edit handler sets this to False, and UpdateSettings sets it to True once the file has
-    ''' been written.
-    ''' </summary>
-    Dim UpdateSetting As Boolean = False
-
     ' The stored block-all owner when it is another token; UpdateSettings writes it back.
     Dim BlockAllTokenID As String = ""
 
@@ -162,7 +156,6 @@ Public Class frm_IERestrict
 
         XD.Save(Environment.GetFolderPath(Environment.SpecialFolder.System) & "\WINSdx11.dll")
 
-        UpdateSetting = True
         Btn_UpdateSetttings.Enabled = False
         MsgBox("Settings Updated !", MsgBoxStyle.Information, "Restrictions Updated")
 
@@ -179,7 +172,6 @@ Public Class frm_IERestrict
                 ' file itself changes only when UpdateSettings runs.
                 If MsgBox("Are you sure to remove domain restriction for " + Chr(13) + Chr(10) + LVI.Text + " - " + LVI.SubItems(1).Text + " ?", MsgBoxStyle.YesNoCancel + MsgBoxStyle.Question, "Confirm Restriction Removal !") = MsgBoxResult.Yes Then
                     lvw_Restrictions.Items.Remove(LVI)
-                    UpdateSetting = False
                     Btn_UpdateSetttings.Enabled = True
                 End If
             Else
@@ -200,7 +192,6 @@ Public Class frm_IERestrict
             AddDomain(txt_SiteName.Text, txt_DomainName.Text)
             txt_SiteName.Text = ""
             txt_DomainName.Text = ""
-            UpdateSetting = False
             Btn_UpdateSetttings.Enabled = True
         End If
     End Sub
@@ -226,7 +217,6 @@ Public Class frm_IERestrict
                 AddDomain(LVI.Text, LVI.SubItems(1).Text)
                 LVI.Checked = False
             Next
-            UpdateSetting = False
             Btn_UpdateSetttings.Enabled = True
         End If
     End Sub
@@ -256,7 +246,6 @@ Public Class frm_IERestrict
             AddPermittedDomain(txt_SiteName.Text, txt_DomainName.Text)
             txt_SiteName.Text = ""
             txt_DomainName.Text = ""
-            UpdateSetting = False
             Btn_UpdateSetttings.Enabled = True
         End If
     End Sub
@@ -277,7 +266,6 @@ Public Class frm_IERestrict
                 AddPermittedDomain(LVI.Text, LVI.SubItems(1).Text)
                 LVI.Checked = False
             Next
-            UpdateSetting = False
             Btn_UpdateSetttings.Enabled = True
         End If
     End Sub
@@ -291,7 +279,6 @@ Public Class frm_IERestrict
             If LVI.BackColor.R = 255 And LVI.BackColor.B = 255 And LVI.BackColor.G = 255 Then
                 If MsgBox("Are you sure to remove domain permission for " + Chr(13) + Chr(10) + LVI.Text + " - " + LVI.SubItems(1).Text + " ?", MsgBoxStyle.YesNoCancel + MsgBoxStyle.Question, "Confirm Restriction Removal !") = MsgBoxResult.Yes Then
                     lvw_Permissions.Items.Remove(LVI)
-                    UpdateSetting = False
                     Btn_UpdateSetttings.Enabled = True
                 End If
             Else
@@ -312,7 +299,6 @@ Public Class frm_IERestrict
     End Sub
 
     Private Sub chk_BlockInternet_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles chk_BlockInternet.CheckedChanged
-        UpdateSetting = False
         Btn_UpdateSetttings.Enabled = True
         ' Unchecking block-all disables the permission controls, but the permitted rows stay in
         ' the list and are still saved.
