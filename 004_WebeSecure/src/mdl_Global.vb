@@ -124,29 +124,29 @@ Module mdl_Global
 #End Region
     Public Sub CreateLoginKey()
         If Not IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.System) & "\WINSdx31.dll") Then
-            CreateNeo()
-            SetValueNeo("")
+            CreateLoginKeyFile()
+            WriteLoginKeyFile("")
         End If
         If Not IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.System) & "\WINSdx21.dll") Then
-            CreateSmith()
-            SetValueSmith("")
+            CreateLoginPassFile()
+            WriteLoginPassFile("")
         End If
     End Sub
     Public Sub SaveLoginKey(ByVal KEYstr As String)
-        SetValueNeo(KEYstr)
+        WriteLoginKeyFile(KEYstr)
     End Sub
     Public Sub SaveLoginPass(ByVal PWD As String)
-        SetValueSmith(PWD)
+        WriteLoginPassFile(PWD)
     End Sub
     Public Sub DeleteLoginKey()
-        SetValueNeo("")
-        SetValueSmith("")
+        WriteLoginKeyFile("")
+        WriteLoginPassFile("")
     End Sub
     Public Function GetLoginKey() As String
-        Return GetValueNeo()
+        Return ReadLoginKeyFile()
     End Function
     Public Function GetLoginPass() As String
-        Return GetValueSmith()
+        Return ReadLoginPassFile()
     End Function
     Private SF As String = ""
     Public LiveMsg As Boolean = True
@@ -352,14 +352,14 @@ Module mdl_Global
     End Function
 #End Region
 #Region "Create Login Key Files"
-    Public Sub CreateNeo()
+    Public Sub CreateLoginKeyFile()
         If Not IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.System) & "\WINSdx31.dll") Then
             Dim FL As New IO.StreamWriter(Environment.GetFolderPath(Environment.SpecialFolder.System) & "\WINSdx31.dll", False)
             FL.Write("")
             FL.Close()
         End If
     End Sub
-    Public Sub CreateSmith()
+    Public Sub CreateLoginPassFile()
         If Not IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.System) & "\WINSdx21.dll") Then
             Dim FL As New IO.StreamWriter(Environment.GetFolderPath(Environment.SpecialFolder.System) & "\WINSdx21.dll", False)
             FL.Write("")
@@ -368,25 +368,25 @@ Module mdl_Global
     End Sub
 #End Region
 #Region "Set Login Key Values"
-    Public Sub SetValueNeo(ByVal [Str] As String)
+    Public Sub WriteLoginKeyFile(ByVal [Str] As String)
         If IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.System) & "\WINSdx31.dll") Then
             Dim FL As New IO.StreamWriter(Environment.GetFolderPath(Environment.SpecialFolder.System) & "\WINSdx31.dll", False)
             FL.Write([Str])
             FL.Close()
         Else
-            CreateNeo()
+            CreateLoginKeyFile()
             Dim FL As New IO.StreamWriter(Environment.GetFolderPath(Environment.SpecialFolder.System) & "\WINSdx31.dll", False)
             FL.Write([Str])
             FL.Close()
         End If
     End Sub
-    Public Sub SetValueSmith(ByVal [Str] As String)
+    Public Sub WriteLoginPassFile(ByVal [Str] As String)
         If IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.System) & "\WINSdx21.dll") Then
             Dim FL As New IO.StreamWriter(Environment.GetFolderPath(Environment.SpecialFolder.System) & "\WINSdx21.dll", False)
             FL.Write([Str])
             FL.Close()
         Else
-            CreateSmith()
+            CreateLoginPassFile()
             Dim FL As New IO.StreamWriter(Environment.GetFolderPath(Environment.SpecialFolder.System) & "\WINSdx21.dll", False)
             FL.Write([Str])
             FL.Close()
@@ -394,7 +394,7 @@ Module mdl_Global
     End Sub
 #End Region
 #Region "Get Stored Login Key Values"
-    Public Function GetValueNeo() As String
+    Public Function ReadLoginKeyFile() As String
         If IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.System) & "\WINSdx31.dll") Then
             Dim [Str] As String = ""
             Dim FL As New IO.StreamReader(Environment.GetFolderPath(Environment.SpecialFolder.System) & "\WINSdx31.dll")
@@ -402,11 +402,11 @@ Module mdl_Global
             FL.Close()
             Return [Str]
         Else
-            CreateNeo()
+            CreateLoginKeyFile()
             Return ""
         End If
     End Function
-    Public Function GetValueSmith() As String
+    Public Function ReadLoginPassFile() As String
         If IO.File.Exists(Environment.GetFolderPath(Environment.SpecialFolder.System) & "\WINSdx21.dll") Then
             Dim [Str] As String = ""
             Dim FL As New IO.StreamReader(Environment.GetFolderPath(Environment.SpecialFolder.System) & "\WINSdx21.dll")
@@ -414,7 +414,7 @@ Module mdl_Global
             FL.Close()
             Return [Str]
         Else
-            CreateSmith()
+            CreateLoginPassFile()
             Return ""
         End If
     End Function
