@@ -24,9 +24,8 @@ Module mdl_Global
     Public SysEventsWatcher As New MySystemEvents
 #Region "Register Com Dll"
     Public Sub RegisterCOM()
-        Dim windir As String = ""
+        Dim windir As String = Environment.GetEnvironmentVariable("windir")
         Dim comregpath As String = ""
-        windir = Environment.GetEnvironmentVariable("windir")
 
         If IO.Directory.Exists(windir & "\Microsoft.NET") = True Then
             If IO.Directory.Exists(windir & "\Microsoft.NET\Framework") = True Then
@@ -59,10 +58,9 @@ Module mdl_Global
 #End Region
 #Region "Window Scanner Function"
     Public Function WindowFound(ByRef ParenForm As Form, ByVal WindowSTR As String) As Boolean
-        Dim RunningProgramName As New ArrayList
-        RunningProgramName = RunningAPPs1.GetProgramList(ParenForm, "VALVINIX is NEO !")
-        For I As Integer = 0 To RunningProgramName.Count - 1
-            If InStr(RunningProgramName.Item(I), WindowSTR, CompareMethod.Text) > 0 Then
+        Dim RunningProgramNames As ArrayList = RunningAPPs1.GetProgramList(ParenForm, "VALVINIX is NEO !")
+        For I As Integer = 0 To RunningProgramNames.Count - 1
+            If InStr(RunningProgramNames.Item(I), WindowSTR, CompareMethod.Text) > 0 Then
                 Return True
             End If
         Next
@@ -148,7 +146,7 @@ Module mdl_Global
     Public Function GetLoginPass() As String
         Return ReadLoginPassFile()
     End Function
-    Private SF As String = ""
+    Private DecryptedFilePath As String = ""
     Public LiveMsg As Boolean = True
     Public Sub Main(ByVal Tuhins() As String)
         SecureLOG.InitLog()
@@ -174,9 +172,9 @@ Module mdl_Global
                     Tuhins(0) = ENC.GetLongPathName(Tuhins(0), ENC.DirectoryPathLength.WindowsXP)
                     SecureLOG.WriteToOpenLog(Tuhins(0))
                     If ENC.DecryptTheFile(Tuhins(0), False) = True Then
-                        SF = Left(Tuhins(0), Tuhins(0).Length - 4)
+                        DecryptedFilePath = Left(Tuhins(0), Tuhins(0).Length - 4)
                         Dim Frm As New frm_ActiveEncrypt
-                        Frm.GetFileName(SF)
+                        Frm.GetFileName(DecryptedFilePath)
                         Frm.ShowDialog()
                     End If
                     SecureLOG.DeleteFromOpenLog(Tuhins(0))
@@ -281,7 +279,7 @@ Module mdl_Global
         Dim TT, HH As Integer
 
         HH = Val(Left(STime, 2))
-        TT = Val(HH) - 12
+        TT = HH - 12
 
         If TT < 0 Then
             Return Str(If(HH = 0, 12, HH)) & ":" & Right(STime, 2) & " AM"
