@@ -451,20 +451,17 @@ Module mdl_BasicFunctions
     Public Sub TakePendingBackup()
         TakingPendingBackup = True
         Dim FullPath, BackPath, BackPath1 As String
-        Dim FolderName As String = ""
         Dim newdate As Date
         If IO.File.Exists(Application.StartupPath & "\Config\PendingSchedule.xml") Then
             ' Duplicate entries are removed and the rows renumbered before loading, so the Nodes6
             ' list below reflects the cleaned file.
             CheckDuplicateEntry()
-            Dim Flag = 0
             Dim i As Integer
             Dim XD3 As New XmlDocument
             Dim Nodes6 As XmlNodeList
             Try
                 XD3.Load(Application.StartupPath & "\Config\PendingSchedule.xml")
                 Nodes6 = XD3.SelectNodes("Schedules/Schedule")
-                Flag = 1
 
                 Dim ScheduleDate1, ScheduleTime As String
                 Dim newdate1 As Date
@@ -522,18 +519,18 @@ Module mdl_BasicFunctions
                                         ' The 12-hour time label, written as the schedules' times
                                         ' are: at 17:05 this gives "05:05 PM", then "05-05-PM"
                                         ' after the replacements; hour 0 is "12" with AM.
-                                        Dim PaHaya As String = Now.ToString("hh:mm tt", Globalization.CultureInfo.InvariantCulture)
-                                        PaHaya = PaHaya.Replace(":", "-")
-                                        PaHaya = PaHaya.Replace(" ", "-")
-                                        If Not System.IO.Directory.Exists(BackPath1 & "\" & PaHaya) Then
-                                            System.IO.Directory.CreateDirectory(BackPath1 & "\" & PaHaya)
+                                        Dim TimeFolder As String = Now.ToString("hh:mm tt", Globalization.CultureInfo.InvariantCulture)
+                                        TimeFolder = TimeFolder.Replace(":", "-")
+                                        TimeFolder = TimeFolder.Replace(" ", "-")
+                                        If Not System.IO.Directory.Exists(BackPath1 & "\" & TimeFolder) Then
+                                            System.IO.Directory.CreateDirectory(BackPath1 & "\" & TimeFolder)
                                         End If
                                         ' If this user's folder for the current minute already
                                         ' exists, the copy is skipped. A second due entry of the
                                         ' same kind in the same minute does not back up that user
                                         ' again.
-                                        If Not System.IO.Directory.Exists(BackPath1 & "\" & PaHaya & "\" & UserName1) Then
-                                            System.IO.Directory.CreateDirectory(BackPath1 & "\" & PaHaya & "\" & UserName1)
+                                        If Not System.IO.Directory.Exists(BackPath1 & "\" & TimeFolder & "\" & UserName1) Then
+                                            System.IO.Directory.CreateDirectory(BackPath1 & "\" & TimeFolder & "\" & UserName1)
 
                                             Dim Fl As Folder
 
@@ -543,7 +540,7 @@ Module mdl_BasicFunctions
                                             Try
                                                 Fl = FSO.GetFolder(mdl_FolderName_Back)
                                             Catch
-                                                GoTo Zolaz
+                                                GoTo NextOutlookUser
                                             End Try
 
                                             ' The 19-character "Taking BackUp of.. " prefix plus
@@ -552,10 +549,10 @@ Module mdl_BasicFunctions
                                             ' Framework, which is why long paths keep only their
                                             ' last 44 characters.
                                             NotifyIconX1.Text = "Taking BackUp of.. " & IIf(mdl_FolderName_Back.Length > 44, Microsoft.VisualBasic.Right(mdl_FolderName_Back, 44), mdl_FolderName_Back) & ""
-                                            TakeBackUp(mdl_FolderName_Back, BackPath1 & "\" & PaHaya & "\" & UserName1 & "\" & Fl.Name, False)
+                                            TakeBackUp(mdl_FolderName_Back, BackPath1 & "\" & TimeFolder & "\" & UserName1 & "\" & Fl.Name, False)
                                         End If
                                     End If
-Zolaz:
+NextOutlookUser:
                                 Next
 
                             ElseIf (IIf(FullPath.Length > Path1.Length, IIf(Microsoft.VisualBasic.Right(FullPath, Path1.Length) = Path1, True, False), False) = True) Then
@@ -574,28 +571,28 @@ Zolaz:
                                         If Not System.IO.Directory.Exists(BackPath1) Then
                                             System.IO.Directory.CreateDirectory(BackPath1)
                                         End If
-                                        Dim PaHaya As String = Now.ToString("hh:mm tt", Globalization.CultureInfo.InvariantCulture)
-                                        PaHaya = PaHaya.Replace(":", "-")
-                                        PaHaya = PaHaya.Replace(" ", "-")
-                                        If Not System.IO.Directory.Exists(BackPath1 & "\" & PaHaya) Then
-                                            System.IO.Directory.CreateDirectory(BackPath1 & "\" & PaHaya)
+                                        Dim TimeFolder As String = Now.ToString("hh:mm tt", Globalization.CultureInfo.InvariantCulture)
+                                        TimeFolder = TimeFolder.Replace(":", "-")
+                                        TimeFolder = TimeFolder.Replace(" ", "-")
+                                        If Not System.IO.Directory.Exists(BackPath1 & "\" & TimeFolder) Then
+                                            System.IO.Directory.CreateDirectory(BackPath1 & "\" & TimeFolder)
                                         End If
-                                        If Not System.IO.Directory.Exists(BackPath1 & "\" & PaHaya & "\" & UserName1) Then
-                                            System.IO.Directory.CreateDirectory(BackPath1 & "\" & PaHaya & "\" & UserName1)
+                                        If Not System.IO.Directory.Exists(BackPath1 & "\" & TimeFolder & "\" & UserName1) Then
+                                            System.IO.Directory.CreateDirectory(BackPath1 & "\" & TimeFolder & "\" & UserName1)
 
                                             Dim Fl As Folder
 
                                             Try
                                                 Fl = FSO.GetFolder(mdl_FolderName_Back)
                                             Catch
-                                                GoTo Zolaz1
+                                                GoTo NextAddressBookUser
                                             End Try
 
                                             NotifyIconX1.Text = "Taking BackUp of.. " & IIf(mdl_FolderName_Back.Length > 44, Microsoft.VisualBasic.Right(mdl_FolderName_Back, 44), mdl_FolderName_Back) & ""
-                                            TakeBackUp(mdl_FolderName_Back, BackPath1 & "\" & PaHaya & "\" & UserName1 & "\" & Fl.Name, False)
+                                            TakeBackUp(mdl_FolderName_Back, BackPath1 & "\" & TimeFolder & "\" & UserName1 & "\" & Fl.Name, False)
                                         End If
                                     End If
-Zolaz1:
+NextAddressBookUser:
                                 Next
 
                             ElseIf (IIf(FullPath.Length > Path2.Length, IIf(Microsoft.VisualBasic.Right(FullPath, Path2.Length) = Path2, True, False), False) = True) Then
@@ -614,28 +611,28 @@ Zolaz1:
                                         If Not System.IO.Directory.Exists(BackPath1) Then
                                             System.IO.Directory.CreateDirectory(BackPath1)
                                         End If
-                                        Dim PaHaya As String = Now.ToString("hh:mm tt", Globalization.CultureInfo.InvariantCulture)
-                                        PaHaya = PaHaya.Replace(":", "-")
-                                        PaHaya = PaHaya.Replace(" ", "-")
-                                        If Not System.IO.Directory.Exists(BackPath1 & "\" & PaHaya) Then
-                                            System.IO.Directory.CreateDirectory(BackPath1 & "\" & PaHaya)
+                                        Dim TimeFolder As String = Now.ToString("hh:mm tt", Globalization.CultureInfo.InvariantCulture)
+                                        TimeFolder = TimeFolder.Replace(":", "-")
+                                        TimeFolder = TimeFolder.Replace(" ", "-")
+                                        If Not System.IO.Directory.Exists(BackPath1 & "\" & TimeFolder) Then
+                                            System.IO.Directory.CreateDirectory(BackPath1 & "\" & TimeFolder)
                                         End If
-                                        If Not System.IO.Directory.Exists(BackPath1 & "\" & PaHaya & "\" & UserName1) Then
-                                            System.IO.Directory.CreateDirectory(BackPath1 & "\" & PaHaya & "\" & UserName1)
+                                        If Not System.IO.Directory.Exists(BackPath1 & "\" & TimeFolder & "\" & UserName1) Then
+                                            System.IO.Directory.CreateDirectory(BackPath1 & "\" & TimeFolder & "\" & UserName1)
 
                                             Dim Fl As Folder
 
                                             Try
                                                 Fl = FSO.GetFolder(mdl_FolderName_Back)
                                             Catch
-                                                GoTo Zolaz2
+                                                GoTo NextOutlookExpressUser
                                             End Try
 
                                             NotifyIconX1.Text = "Taking BackUp of.. " & IIf(mdl_FolderName_Back.Length > 44, Microsoft.VisualBasic.Right(mdl_FolderName_Back, 44), mdl_FolderName_Back) & ""
-                                            TakeBackUp(mdl_FolderName_Back, BackPath1 & "\" & PaHaya & "\" & UserName1 & "\" & Fl.Name, False)
+                                            TakeBackUp(mdl_FolderName_Back, BackPath1 & "\" & TimeFolder & "\" & UserName1 & "\" & Fl.Name, False)
                                         End If
                                     End If
-Zolaz2:
+NextOutlookExpressUser:
                                 Next
 
                             Else
@@ -649,7 +646,7 @@ Zolaz2:
                                 ' entry still leaves the pending list.
                                 If Not (System.IO.Directory.Exists(mdl_FolderName_Back.Trim)) Then
                                     If Not (IO.File.Exists(mdl_FolderName_Back.Trim)) Then
-                                        GoTo Zolaz3
+                                        GoTo RemoveDueEntry
                                     Else
                                         IsFile = True
                                     End If
@@ -663,17 +660,17 @@ Zolaz2:
                                 ElseIf (System.IO.Directory.Exists(txt_BackUpPath_Text.Trim)) Then
                                     BackPath1 = txt_BackUpPath_Text.Trim
                                 End If
-                                Dim PaHaya As String = Now.ToString("hh:mm tt", Globalization.CultureInfo.InvariantCulture)
-                                PaHaya = PaHaya.Replace(":", "-")
-                                PaHaya = PaHaya.Replace(" ", "-")
+                                Dim TimeFolder As String = Now.ToString("hh:mm tt", Globalization.CultureInfo.InvariantCulture)
+                                TimeFolder = TimeFolder.Replace(":", "-")
+                                TimeFolder = TimeFolder.Replace(" ", "-")
                                 ' Generic backups go to <backup folder>\<d-m-yyyy>\<time>\<item
                                 ' name>, with no per-user level and no check for an existing item
                                 ' folder.
                                 If Not (System.IO.Directory.Exists(BackPath1 & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year)) Then
                                     System.IO.Directory.CreateDirectory(BackPath1 & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year)
                                 End If
-                                If Not System.IO.Directory.Exists(BackPath1 & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & PaHaya) Then
-                                    System.IO.Directory.CreateDirectory(BackPath1 & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & PaHaya)
+                                If Not System.IO.Directory.Exists(BackPath1 & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & TimeFolder) Then
+                                    System.IO.Directory.CreateDirectory(BackPath1 & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & TimeFolder)
                                 End If
                                 NotifyIconX1.Text = "Taking BackUp of.. " & IIf(mdl_FolderName_Back.Length > 44, Microsoft.VisualBasic.Right(mdl_FolderName_Back, 44), mdl_FolderName_Back) & ""
                                 If Not (IsFile) Then
@@ -685,7 +682,7 @@ Zolaz2:
                                     ' update around the blocking TakeBackUp call.
                                     System.Windows.Forms.Application.DoEvents()
                                     System.Windows.Forms.Application.DoEvents()
-                                    TakeBackUp(mdl_FolderName_Back, BackPath1 & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & PaHaya & "\" & Fl.Name, IsFile)
+                                    TakeBackUp(mdl_FolderName_Back, BackPath1 & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & TimeFolder & "\" & Fl.Name, IsFile)
                                     System.Windows.Forms.Application.DoEvents()
                                     System.Windows.Forms.Application.DoEvents()
                                 Else
@@ -696,7 +693,7 @@ Zolaz2:
                                     Fi = FSO.GetFile(mdl_FolderName_Back)
                                     System.Windows.Forms.Application.DoEvents()
                                     System.Windows.Forms.Application.DoEvents()
-                                    TakeBackUp(mdl_FolderName_Back, BackPath1 & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & PaHaya & "\" & Fi.Name, IsFile)
+                                    TakeBackUp(mdl_FolderName_Back, BackPath1 & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & TimeFolder & "\" & Fi.Name, IsFile)
                                     System.Windows.Forms.Application.DoEvents()
                                     System.Windows.Forms.Application.DoEvents()
                                 End If
@@ -708,7 +705,7 @@ Zolaz2:
 ' The removal below runs for every due entry, and an entry not yet due stays for a later pass. A
 ' backup failure caught per entry is shown and still reaches this point, so one bad entry does
 ' not stop the others.
-Zolaz3:
+RemoveDueEntry:
                     'Now Delete Entry From PendingSchedule
                     If newdate1 <= newdate Then
                         XD3.SelectSingleNode("Schedules").RemoveChild(Nodes6.Item(i))
