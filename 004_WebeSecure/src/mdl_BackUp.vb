@@ -88,24 +88,24 @@ Module mdl_BackUp
     ''' date folder and time slot produce only one backup and one history entry. The tray icon shows
     ''' the busy image while the work runs.
     ''' </summary>
-    Public Sub TakeBackUp(ByVal SourcrFolder As String, ByVal DestFolder As String, Optional ByVal IsFile As Boolean = False)
+    Public Sub TakeBackUp(ByVal SourcePath As String, ByVal DestFolder As String, Optional ByVal IsFile As Boolean = False)
         ' Zip mode writes a single archive next to the dated folder and does not create a folder
         ' named DestFolder.
         If mdl_XML.IsAutoBackUpZip = True Then
             If File.Exists(DestFolder & ".zip") = False Then
                 NotifyIconX1.Icon = NotifyIconBusy.Icon
                 If IsFile = False Then
-                    SharpZip.ZipFolder2(SourcrFolder, DestFolder & ".zip")
-                    AddNewHistory(SourcrFolder, DestFolder & ".zip", False, GetDateVal(Now.Date), GetTimeVal(Now))
+                    SharpZip.ZipFolder2(SourcePath, DestFolder & ".zip")
+                    AddNewHistory(SourcePath, DestFolder & ".zip", False, GetDateVal(Now.Date), GetTimeVal(Now))
                 Else
                     Dim Fi As Scripting.File
                     Dim Fo As New Scripting.FileSystemObject
 
-                    Fi = Fo.GetFile(SourcrFolder)
+                    Fi = Fo.GetFile(SourcePath)
                     ' For a single file the zip helper gets the bare file name and its parent
                     ' folder path separately, so only that one file goes into the archive.
                     SharpZip.ZipFile2(Fi.Name, Fi.ParentFolder.Path, DestFolder & ".zip")
-                    AddNewHistory(SourcrFolder, DestFolder & ".zip", False, GetDateVal(Now.Date), GetTimeVal(Now))
+                    AddNewHistory(SourcePath, DestFolder & ".zip", False, GetDateVal(Now.Date), GetTimeVal(Now))
                 End If
                 NotifyIconX1.Icon = NotifyIconNormal.Icon
             End If
@@ -115,18 +115,18 @@ Module mdl_BackUp
             If Directory.Exists(DestFolder & "\") = False Then
                 NotifyIconX1.Icon = NotifyIconBusy.Icon
                 If IsFile = False Then
-                    FSO.CopyFolder(SourcrFolder, DestFolder, True)
+                    FSO.CopyFolder(SourcePath, DestFolder, True)
                 Else
                     ' The folder is created first and the trailing backslash on the destination
                     ' makes CopyFile put the file inside DestFolder under its own name, with
                     ' overwrite on.
                     Directory.CreateDirectory(DestFolder & "\")
-                    FSO.CopyFile(SourcrFolder, DestFolder & "\", True)
+                    FSO.CopyFile(SourcePath, DestFolder & "\", True)
                 End If
 
                 ' The history records the folder path in copy mode and the .zip path in zip mode,
                 ' with the third argument True or False to match.
-                AddNewHistory(SourcrFolder, DestFolder, True, GetDateVal(Now.Date), GetTimeVal(Now))
+                AddNewHistory(SourcePath, DestFolder, True, GetDateVal(Now.Date), GetTimeVal(Now))
                 NotifyIconX1.Icon = NotifyIconNormal.Icon
             End If
         End If
@@ -313,29 +313,29 @@ Module mdl_BackUp
                                 If Directory.Exists(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year) = False Then Directory.CreateDirectory(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year)
                                 If Directory.Exists(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath) = False Then Directory.CreateDirectory(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath)
 
-                                Dim FolderName As Scripting.Folder
-                                Dim FileName As Scripting.File
+                                Dim SourceFolder As Scripting.Folder
+                                Dim SourceFile As Scripting.File
 
                                 If IsFile = False Then
-                                    FolderName = FSO.GetFolder(mdl_FolderName_Back)
+                                    SourceFolder = FSO.GetFolder(mdl_FolderName_Back)
                                     Application.DoEvents()
                                     ' "Taking BackUp of.. " is 19 characters; adding at most 44
                                     ' characters from the end of the path keeps the tray text at
                                     ' 63 characters, the NotifyIcon limit.
                                     NotifyIconX.Text = "Taking BackUp of.. " & IIf(mdl_FolderName_Back.Length > 44, Strings.Right(mdl_FolderName_Back, 44), mdl_FolderName_Back) & ""
                                     Application.DoEvents()
-                                    TakeBackUp(mdl_FolderName_Back, Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & FolderName.Name, IsFile)
+                                    TakeBackUp(mdl_FolderName_Back, Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & SourceFolder.Name, IsFile)
                                     Application.DoEvents()
                                     ' Restores the normal tray tooltip, built from the revision
                                     ' and token numbers, once this backup returns.
                                     NotifyIconX.Text = "WEB-e-SECURE" & Glb_Pub_RevNo & "." & Glb_Pub_TokenNo & vbCrLf & "Double click here to Open !"
                                     Application.DoEvents()
                                 Else
-                                    FileName = FSO.GetFile(mdl_FolderName_Back)
+                                    SourceFile = FSO.GetFile(mdl_FolderName_Back)
                                     Application.DoEvents()
                                     NotifyIconX.Text = "Taking BackUp of.. " & IIf(mdl_FolderName_Back.Length > 44, Strings.Right(mdl_FolderName_Back, 44), mdl_FolderName_Back) & ""
                                     Application.DoEvents()
-                                    TakeBackUp(mdl_FolderName_Back, Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & FileName.Name, IsFile)
+                                    TakeBackUp(mdl_FolderName_Back, Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & SourceFile.Name, IsFile)
                                     Application.DoEvents()
                                     NotifyIconX.Text = "WEB-e-SECURE" & Glb_Pub_RevNo & "." & Glb_Pub_TokenNo & vbCrLf & "Double click here to Open !"
                                     Application.DoEvents()
@@ -387,12 +387,12 @@ NextDailyTime:
                                     If Directory.Exists(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year) = False Then Directory.CreateDirectory(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year)
                                     If Directory.Exists(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath) = False Then Directory.CreateDirectory(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath)
 
-                                    Dim FolderName As Scripting.Folder
-                                    FolderName = FSO.GetFolder(mdl_FolderName_Back)
+                                    Dim SourceFolder As Scripting.Folder
+                                    SourceFolder = FSO.GetFolder(mdl_FolderName_Back)
                                     Application.DoEvents()
                                     NotifyIconX.Text = "Taking BackUp of.. " & IIf(mdl_FolderName_Back.Length > 44, Strings.Right(mdl_FolderName_Back, 44), mdl_FolderName_Back) & ""
                                     Application.DoEvents()
-                                    TakeBackUp(mdl_FolderName_Back, Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & FolderName.Name)
+                                    TakeBackUp(mdl_FolderName_Back, Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & SourceFolder.Name)
                                     Application.DoEvents()
                                     NotifyIconX.Text = "WEB-e-SECURE" & Glb_Pub_RevNo & "." & Glb_Pub_TokenNo & vbCrLf & "Double click here to Open !"
                                     Application.DoEvents()
@@ -442,12 +442,12 @@ NextWeeklyTime:
                                     If Directory.Exists(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year) = False Then Directory.CreateDirectory(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year)
                                     If Directory.Exists(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath) = False Then Directory.CreateDirectory(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath)
 
-                                    Dim FolderName As Scripting.Folder
-                                    FolderName = FSO.GetFolder(mdl_FolderName_Back)
+                                    Dim SourceFolder As Scripting.Folder
+                                    SourceFolder = FSO.GetFolder(mdl_FolderName_Back)
                                     Application.DoEvents()
                                     NotifyIconX.Text = "Taking BackUp of.. " & IIf(mdl_FolderName_Back.Length > 44, Strings.Right(mdl_FolderName_Back, 44), mdl_FolderName_Back) & ""
                                     Application.DoEvents()
-                                    TakeBackUp(mdl_FolderName_Back, Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & FolderName.Name)
+                                    TakeBackUp(mdl_FolderName_Back, Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & SourceFolder.Name)
                                     Application.DoEvents()
                                     NotifyIconX.Text = "WEB-e-SECURE" & Glb_Pub_RevNo & "." & Glb_Pub_TokenNo & vbCrLf & "Double click here to Open !"
                                     Application.DoEvents()
@@ -544,17 +544,17 @@ NextSchedule:
     ''' DoBackUp, which shows it.
     ''' </summary>
     Public Sub TakeTemplatesBackup(ByVal TemplateName As String, ByVal CTime As String, ByVal BackupPath As String)
-        Dim FolderName As Scripting.Folder
-        Dim Str As String = ""
+        Dim SourceFolder As Scripting.Folder
+        Dim UserName As String = ""
         Dim BackFolder As String
         Dim Path As String
         Dim ChildPath As String
-        For Each Str In UserArray
+        For Each UserName In UserArray
             ' TemplateName is compared case-insensitively but used as given in the folder name;
             ' DoBackUp always passes it in lowercase.
             If TemplateName.ToLower = "address book" Then
                 BackFolder = ""
-                mdl_FolderName_Back = mdl_OutlookBackUp.GetSpecialPath(mdl_OutlookBackUp.SPFolder.AddressBook, Str)
+                mdl_FolderName_Back = mdl_OutlookBackUp.GetSpecialPath(mdl_OutlookBackUp.SPFolder.AddressBook, UserName)
                 ' Users without this folder are skipped before any backup folder is created for
                 ' them.
                 If Directory.Exists(mdl_FolderName_Back.Trim) = False Then Continue For
@@ -576,25 +576,25 @@ NextSchedule:
                 ' Creates the template and user levels one at a time beneath the date and time
                 ' folders made above.
                 If Directory.Exists(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & TemplateName) = False Then Directory.CreateDirectory(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & TemplateName)
-                If Directory.Exists(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & TemplateName & "\" & Str) = False Then Directory.CreateDirectory(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & TemplateName & "\" & Str)
+                If Directory.Exists(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & TemplateName & "\" & UserName) = False Then Directory.CreateDirectory(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & TemplateName & "\" & UserName)
                 ' If the folder cannot be opened, only this user is skipped, and the folders just
                 ' created are left in place.
                 Try
-                    FolderName = FSO.GetFolder(mdl_FolderName_Back)
+                    SourceFolder = FSO.GetFolder(mdl_FolderName_Back)
                 Catch
                     Continue For
                 End Try
                 Application.DoEvents()
                 NotifyIconX1.Text = "Taking BackUp of.. " & IIf(mdl_FolderName_Back.Length > 44, Strings.Right(mdl_FolderName_Back, 44), mdl_FolderName_Back) & ""
                 Application.DoEvents()
-                TakeBackUp(mdl_FolderName_Back, Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & TemplateName & "\" & Str & "\" & FolderName.Name)
+                TakeBackUp(mdl_FolderName_Back, Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & TemplateName & "\" & UserName & "\" & SourceFolder.Name)
                 Application.DoEvents()
                 NotifyIconX1.Text = "WEB-e-SECURE" & Glb_Pub_RevNo & "." & Glb_Pub_TokenNo & vbCrLf & "Double click here to Open !"
                 Application.DoEvents()
 
             ElseIf TemplateName.ToLower = "outlook express" Then
                 BackFolder = ""
-                mdl_FolderName_Back = mdl_OutlookBackUp.GetSpecialPath(mdl_OutlookBackUp.SPFolder.OutlookExpress, Str)
+                mdl_FolderName_Back = mdl_OutlookBackUp.GetSpecialPath(mdl_OutlookBackUp.SPFolder.OutlookExpress, UserName)
                 If Directory.Exists(mdl_FolderName_Back.Trim) = False Then Continue For
                 BackFolder = BackupPath
                 Path = ""
@@ -611,23 +611,23 @@ NextSchedule:
                 If Directory.Exists(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year) = False Then Directory.CreateDirectory(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year)
                 If Directory.Exists(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath) = False Then Directory.CreateDirectory(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath)
                 If Directory.Exists(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & TemplateName) = False Then Directory.CreateDirectory(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & TemplateName)
-                If Directory.Exists(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & TemplateName & "\" & Str) = False Then Directory.CreateDirectory(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & TemplateName & "\" & Str)
+                If Directory.Exists(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & TemplateName & "\" & UserName) = False Then Directory.CreateDirectory(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & TemplateName & "\" & UserName)
                 Try
-                    FolderName = FSO.GetFolder(mdl_FolderName_Back)
+                    SourceFolder = FSO.GetFolder(mdl_FolderName_Back)
                 Catch
                     Continue For
                 End Try
                 Application.DoEvents()
                 NotifyIconX1.Text = "Taking BackUp of.. " & IIf(mdl_FolderName_Back.Length > 44, Strings.Right(mdl_FolderName_Back, 44), mdl_FolderName_Back) & ""
                 Application.DoEvents()
-                TakeBackUp(mdl_FolderName_Back, Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & TemplateName & "\" & Str & "\" & FolderName.Name)
+                TakeBackUp(mdl_FolderName_Back, Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & TemplateName & "\" & UserName & "\" & SourceFolder.Name)
                 Application.DoEvents()
                 NotifyIconX1.Text = "WEB-e-SECURE" & Glb_Pub_RevNo & "." & Glb_Pub_TokenNo & vbCrLf & "Double click here to Open !"
                 Application.DoEvents()
 
             ElseIf TemplateName.ToLower = "outlook" Then
                 BackFolder = ""
-                mdl_FolderName_Back = mdl_OutlookBackUp.GetSpecialPath(mdl_OutlookBackUp.SPFolder.MicrosoftOutlook, Str)
+                mdl_FolderName_Back = mdl_OutlookBackUp.GetSpecialPath(mdl_OutlookBackUp.SPFolder.MicrosoftOutlook, UserName)
                 If Directory.Exists(mdl_FolderName_Back.Trim) = False Then Continue For
                 BackFolder = BackupPath
                 Path = ""
@@ -643,16 +643,16 @@ NextSchedule:
                 If Directory.Exists(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year) = False Then Directory.CreateDirectory(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year)
                 If Directory.Exists(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath) = False Then Directory.CreateDirectory(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath)
                 If Directory.Exists(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & TemplateName) = False Then Directory.CreateDirectory(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & TemplateName)
-                If Directory.Exists(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & TemplateName & "\" & Str) = False Then Directory.CreateDirectory(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & TemplateName & "\" & Str)
+                If Directory.Exists(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & TemplateName & "\" & UserName) = False Then Directory.CreateDirectory(Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & TemplateName & "\" & UserName)
                 Try
-                    FolderName = FSO.GetFolder(mdl_FolderName_Back)
+                    SourceFolder = FSO.GetFolder(mdl_FolderName_Back)
                 Catch
                     Continue For
                 End Try
                 Application.DoEvents()
                 NotifyIconX1.Text = "Taking BackUp of.. " & IIf(mdl_FolderName_Back.Length > 44, Strings.Right(mdl_FolderName_Back, 44), mdl_FolderName_Back) & ""
                 Application.DoEvents()
-                TakeBackUp(mdl_FolderName_Back, Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & TemplateName & "\" & Str & "\" & FolderName.Name)
+                TakeBackUp(mdl_FolderName_Back, Path & "\" & Now.Day & "-" & Now.Month & "-" & Now.Year & "\" & ChildPath & "\" & TemplateName & "\" & UserName & "\" & SourceFolder.Name)
                 Application.DoEvents()
                 NotifyIconX1.Text = "WEB-e-SECURE" & Glb_Pub_RevNo & "." & Glb_Pub_TokenNo & vbCrLf & "Double click here to Open !"
                 Application.DoEvents()
@@ -678,10 +678,10 @@ NextSchedule:
             ' " 0/ 0".
             Dim FileEntries() As String = Directory.GetFiles(Application.StartupPath & "\Log", "*.xml")
             For Each FileEntry As String In FileEntries
-                Dim Str As String = Path.GetFileName(FileEntry)
+                Dim FileName As String = Path.GetFileName(FileEntry)
                 ' Only files whose name starts with "autobackuplog" (13 characters, any case) are
                 ' read; a file that fails to load throws to the caller.
-                If Strings.Left(Str, 13).ToLower = "autobackuplog" And Strings.Right(Str, 4).ToLower = ".xml" Then
+                If Strings.Left(FileName, 13).ToLower = "autobackuplog" And Strings.Right(FileName, 4).ToLower = ".xml" Then
                     Dim Xd As New Xml.XmlDocument
                     Xd.Load(FileEntry)
                     Dim XN As Xml.XmlNodeList = Xd.SelectNodes("AutoBackUpHistory/History")
