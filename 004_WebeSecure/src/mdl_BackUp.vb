@@ -95,7 +95,7 @@ Module mdl_BackUp
             If File.Exists(DestFolder & ".zip") = False Then
                 NotifyIconX1.Icon = NotifyIconBusy.Icon
                 If IsFile = False Then
-                    SharpZip.ZipFolder2(SourcePath, DestFolder & ".zip")
+                    SharpZip.ZipFolder(SourcePath, DestFolder & ".zip")
                     AddNewHistory(SourcePath, DestFolder & ".zip", False, GetDateVal(Now.Date), GetTimeVal(Now))
                 Else
                     Dim Fi As Scripting.File
@@ -104,7 +104,7 @@ Module mdl_BackUp
                     Fi = Fo.GetFile(SourcePath)
                     ' For a single file the zip helper gets the bare file name and its parent
                     ' folder path separately, so only that one file goes into the archive.
-                    SharpZip.ZipFile2(Fi.Name, Fi.ParentFolder.Path, DestFolder & ".zip")
+                    SharpZip.ZipFile(Fi.Name, Fi.ParentFolder.Path, DestFolder & ".zip")
                     AddNewHistory(SourcePath, DestFolder & ".zip", False, GetDateVal(Now.Date), GetTimeVal(Now))
                 End If
                 NotifyIconX1.Icon = NotifyIconNormal.Icon
@@ -256,8 +256,7 @@ Module mdl_BackUp
                             If XNx.Item(I2).InnerXml = lbl_Clock_Text Then
 
                                 Try
-                                    Dim Folder As String = ""
-                                    Folder = XN.Item(I).SelectSingleNode("Path").InnerXml.ToLower
+                                    Dim Folder As String = XN.Item(I).SelectSingleNode("Path").InnerXml.ToLower
                                     ' Each test first checks that Folder is strictly longer than
                                     ' the suffix, so a path equal to a suffix alone does not
                                     ' match; a path ending in "\microsoft\outlook express" counts
@@ -352,8 +351,7 @@ NextDailyTime:
                                 If XNx.Item(I2).InnerXml = lbl_Clock_Text Then
 
                                     Try
-                                        Dim Folder As String = ""
-                                        Folder = XN.Item(I).SelectSingleNode("Path").InnerXml.ToLower
+                                        Dim Folder As String = XN.Item(I).SelectSingleNode("Path").InnerXml.ToLower
                                         If (IIf(Folder.Length > Path1.Length, IIf(Strings.Right(Folder, Path1.Length) = Path1, True, False), False) _
                                                 Or IIf(Folder.Length > Path2.Length, IIf(Strings.Right(Folder, Path2.Length) = Path2, True, False), False) _
                                                 Or IIf(Folder.Length > Path3.Length, IIf(Strings.Right(Folder, Path3.Length) = Path3, True, False), False)) = True Then
@@ -409,8 +407,7 @@ NextWeeklyTime:
                                 If XNx.Item(I2).InnerXml = lbl_Clock_Text Then
 
                                     Try
-                                        Dim Folder As String = ""
-                                        Folder = XN.Item(I).SelectSingleNode("Path").InnerXml.ToLower
+                                        Dim Folder As String = XN.Item(I).SelectSingleNode("Path").InnerXml.ToLower
                                         If (IIf(Folder.Length > Path1.Length, IIf(Strings.Right(Folder, Path1.Length) = Path1, True, False), False) _
                                                 Or IIf(Folder.Length > Path2.Length, IIf(Strings.Right(Folder, Path2.Length) = Path2, True, False), False) _
                                                 Or IIf(Folder.Length > Path3.Length, IIf(Strings.Right(Folder, Path3.Length) = Path3, True, False), False)) = True Then
@@ -672,7 +669,6 @@ NextSchedule:
         Dim OverSized As Integer
         OverAged = 0
         OverSized = 0
-        Dim FSO As New Scripting.FileSystemObject
         If Directory.Exists(Application.StartupPath & "\Log") = True Then
             ' Only top-level .xml files in the Log folder are scanned; a missing Log folder gives
             ' " 0/ 0".
