@@ -96,7 +96,6 @@ Module mdl_OutlookBackUp
 
                                 IO.Directory.CreateDirectory(newFolderFullName & "\" & currentTimeSTR & "\" & userName)
 
-                                mdl_FolderName_Back = ""
                                 mdl_FolderName_Back = GetSpecialPath(SPFolder.AddressBook, userName)
                                 Dim NewFldr As Scripting.Folder
                                 ' A missing source folder makes GetFolder throw. The user is
@@ -171,7 +170,6 @@ Module mdl_OutlookBackUp
                             If Not IO.Directory.Exists(newFolderFullName & "\" & currentTimeSTR & "\" & userName) Then
 
                                 IO.Directory.CreateDirectory(newFolderFullName & "\" & currentTimeSTR & "\" & userName)
-                                mdl_FolderName_Back = ""
                                 mdl_FolderName_Back = GetSpecialPath(SPFolder.OutlookExpress, userName)
                                 Dim NewFldr As Scripting.Folder
                                 Try
@@ -231,10 +229,10 @@ Module mdl_OutlookBackUp
     ''' </summary>
     Private Function CheckMicrosoftOutlookInstance() As Boolean
 
-        Dim Procesobj() As Process
-        Procesobj = System.Diagnostics.Process.GetProcessesByName("OUTLOOK")
+        Dim OutlookProcesses() As Process
+        OutlookProcesses = System.Diagnostics.Process.GetProcessesByName("OUTLOOK")
 
-        If Procesobj.Length > 0 Then
+        If OutlookProcesses.Length > 0 Then
             Return True
         Else
             AskOutlook = True
@@ -261,7 +259,6 @@ Module mdl_OutlookBackUp
         ' pending-schedule branch also records them.
         For Each userName In UserArray
             newFolderFullName = txt_BackUpPath_Text & "\Microsoft Outlook BackUp\" & Now.Day & "-" & Now.Month & "-" & Now.Year
-            mdl_FolderName_Back = ""
             mdl_FolderName_Back = GetSpecialPath(SPFolder.MicrosoftOutlook, userName)
             ' Checked again for every user, so closing Outlook part way through the loop lets the
             ' remaining users be backed up.
