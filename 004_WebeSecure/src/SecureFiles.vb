@@ -25,7 +25,7 @@ Public Class SecureLOG
         End If
 
         If File.Exists(LogActivitiesPath) = False Then
-            ActivitiesLog()
+            CreateActivitiesLog()
         End If
 
 
@@ -39,7 +39,7 @@ Public Class SecureLOG
         W.Close()
     End Sub
 
-    Private Shared Sub ActivitiesLog()
+    Private Shared Sub CreateActivitiesLog()
         Dim W As New StreamWriter(LogActivitiesPath)
         W.Write("<ActLog></ActLog>")
         W.Close()
