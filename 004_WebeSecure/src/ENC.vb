@@ -56,9 +56,8 @@ Public Class ENC
     End Sub
 
     Public Shared Function GetShortPathName(ByVal strPath As String, Optional ByVal enumDirectoryPathLength As DirectoryPathLength = DirectoryPathLength.WindowsXP) As String
-        Dim intLength As Integer
         Dim objStringBuilder As New System.Text.StringBuilder(enumDirectoryPathLength)
-        intLength = GetShortPathName(strPath, objStringBuilder, enumDirectoryPathLength)
+        GetShortPathName(strPath, objStringBuilder, enumDirectoryPathLength)
         Return objStringBuilder.ToString
     End Function 'GetShortPathName
 
@@ -194,7 +193,6 @@ Public Class ENC
             outFile.SetLength(0)
 
             Dim Buffer(4096) As Byte
-            Dim ProcessBuffer(4096) As Byte
 
             Dim bytesRead As Integer
             Dim bytesProcessed As Long = 8
@@ -302,7 +300,6 @@ Public Class ENC
             outFile.SetLength(0)
 
             Dim Buffer(4096) As Byte
-            Dim ProcessBuffer(4096) As Byte
 
             Dim bytesRead As Integer
             Dim bytesProcessed As Long = 0
@@ -440,18 +437,18 @@ Public Class ENC
 
     Public Shared Sub EncryptTheFolder(ByVal FolderPath As String)
         If LoginOK = False Then Exit Sub
-        Dim str1() As String
-        str1 = System.IO.Directory.GetFiles(FolderPath)
-        For i As Integer = 0 To str1.Length - 1
+        Dim Files() As String
+        Files = System.IO.Directory.GetFiles(FolderPath)
+        For i As Integer = 0 To Files.Length - 1
 
-            EncryptTheFile(str1(i))
+            EncryptTheFile(Files(i))
 
         Next
         Try
-            Dim str As String()
-            str = System.IO.Directory.GetDirectories(FolderPath)
-            For i As Integer = 0 To str.Length - 1
-                EncryptTheFolder(str(i))
+            Dim SubFolders As String()
+            SubFolders = System.IO.Directory.GetDirectories(FolderPath)
+            For i As Integer = 0 To SubFolders.Length - 1
+                EncryptTheFolder(SubFolders(i))
             Next
         Catch
 
@@ -462,17 +459,17 @@ Public Class ENC
     Public Shared Function DecryptTheFolder(ByVal FolderPath As String) As Boolean
         If LoginOK = False Then Exit Function
         DecryptTheFolder = True
-        Dim str() As String
-        str = System.IO.Directory.GetFiles(FolderPath)
-        For i As Integer = 0 To str.Length - 1
-            If Microsoft.VisualBasic.Right(str(i), 4) = ".wes" Then
-                If Not DecryptFileNew(str(i)) Then DecryptTheFolder = False
+        Dim Files() As String
+        Files = System.IO.Directory.GetFiles(FolderPath)
+        For i As Integer = 0 To Files.Length - 1
+            If Microsoft.VisualBasic.Right(Files(i), 4) = ".wes" Then
+                If Not DecryptFileNew(Files(i)) Then DecryptTheFolder = False
             End If
         Next
-        Dim str1() As String
-        str1 = System.IO.Directory.GetDirectories(FolderPath)
-        For i As Integer = 0 To str1.Length - 1
-            If Not DecryptTheFolder(str1(i)) Then DecryptTheFolder = False
+        Dim SubFolders() As String
+        SubFolders = System.IO.Directory.GetDirectories(FolderPath)
+        For i As Integer = 0 To SubFolders.Length - 1
+            If Not DecryptTheFolder(SubFolders(i)) Then DecryptTheFolder = False
         Next
 
 
