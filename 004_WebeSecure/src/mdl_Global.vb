@@ -69,29 +69,29 @@ Module mdl_Global
 #End Region
 #Region "Draw Form BackGround"
     Public Sub DrawFormBackGround(ByRef FRM As Form, ByVal Color1 As Color, ByVal Color2 As Color, ByVal Angle As Integer)
-        Dim graphicsrect As New Bitmap(FRM.Width, FRM.Height)
-        Dim Cg As New Rectangle(0, 0, FRM.Width, FRM.Height)
-        Dim g As Drawing2D.LinearGradientBrush = New Drawing2D.LinearGradientBrush(Cg, Color1, Color2, Angle)
+        Dim BackImage As New Bitmap(FRM.Width, FRM.Height)
+        Dim Bounds As New Rectangle(0, 0, FRM.Width, FRM.Height)
+        Dim GradientBrush As Drawing2D.LinearGradientBrush = New Drawing2D.LinearGradientBrush(Bounds, Color1, Color2, Angle)
         Dim GC As Graphics
-        GC = Graphics.FromImage(graphicsrect)
-        GC.FillRectangle(g, Cg)
+        GC = Graphics.FromImage(BackImage)
+        GC.FillRectangle(GradientBrush, Bounds)
         GC.Dispose()
-        g.Dispose()
+        GradientBrush.Dispose()
         Dim OldImage As Image = FRM.BackgroundImage
-        FRM.BackgroundImage = graphicsrect
+        FRM.BackgroundImage = BackImage
         If OldImage IsNot Nothing Then OldImage.Dispose()
     End Sub
     Public Sub DrawPanelBackGround(ByRef FRM As Panel, ByVal Color1 As Color, ByVal Color2 As Color, ByVal Angle As Integer)
-        Dim graphicsrect As New Bitmap(FRM.Width, FRM.Height)
-        Dim Cg As New Rectangle(0, 0, FRM.Width, FRM.Height)
-        Dim g As Drawing2D.LinearGradientBrush = New Drawing2D.LinearGradientBrush(Cg, Color1, Color2, Angle)
+        Dim BackImage As New Bitmap(FRM.Width, FRM.Height)
+        Dim Bounds As New Rectangle(0, 0, FRM.Width, FRM.Height)
+        Dim GradientBrush As Drawing2D.LinearGradientBrush = New Drawing2D.LinearGradientBrush(Bounds, Color1, Color2, Angle)
         Dim GC As Graphics
-        GC = Graphics.FromImage(graphicsrect)
-        GC.FillRectangle(g, Cg)
+        GC = Graphics.FromImage(BackImage)
+        GC.FillRectangle(GradientBrush, Bounds)
         GC.Dispose()
-        g.Dispose()
+        GradientBrush.Dispose()
         Dim OldImage As Image = FRM.BackgroundImage
-        FRM.BackgroundImage = graphicsrect
+        FRM.BackgroundImage = BackImage
         If OldImage IsNot Nothing Then OldImage.Dispose()
     End Sub
 #End Region
@@ -195,40 +195,40 @@ Module mdl_Global
                     Tuhins(0) = ENC.GetLongPathName(Tuhins(0), ENC.DirectoryPathLength.WindowsXP)
                     Select Case LCase(Tuhins(1))
                         Case "encfile"
-                            Dim objbin As New System.IO.FileInfo(Tuhins(0))
+                            Dim TargetFile As New System.IO.FileInfo(Tuhins(0))
                             If Right((Tuhins(0)), 4).ToLower = ".wes" Then
-                                MsgBox(objbin.Name & " is an Encrypted File !" & vbNewLine & _
+                                MsgBox(TargetFile.Name & " is an Encrypted File !" & vbNewLine & _
                                        "Encrypted files can not be Encrypted again !", MsgBoxStyle.Exclamation, _
                                        "Encrypted File Found !")
                                 Exit Sub
                             End If
                             ENC.EncryptTheFile(Tuhins(0))
-                            AddEncFile(objbin.Name, Tuhins(0))
+                            AddEncFile(TargetFile.Name, Tuhins(0))
                             DoRefresh()
                         Case "decfile"
-                            Dim objbin As New System.IO.FileInfo(Tuhins(0))
+                            Dim TargetFile As New System.IO.FileInfo(Tuhins(0))
                             If Right((Tuhins(0)), 4).ToLower <> ".wes" Then
-                                MsgBox(objbin.Name & " is not an Encrypted File !" & vbNewLine & _
+                                MsgBox(TargetFile.Name & " is not an Encrypted File !" & vbNewLine & _
                                        "To Decrypted a file, you have to select an Encrypted File !" & vbNewLine & _
                                        "Please Select an Encrypted File !", MsgBoxStyle.Exclamation, _
                                        "Encrypted File not Found !")
                                 Exit Sub
                             End If
                             If ENC.DecryptTheFile(Tuhins(0), False) Then
-                                RemoveEncFile(Left(objbin.Name, objbin.Name.Length - 4), Left(Tuhins(0), Tuhins(0).Length - 4))
+                                RemoveEncFile(Left(TargetFile.Name, TargetFile.Name.Length - 4), Left(Tuhins(0), Tuhins(0).Length - 4))
                             End If
                             DoRefresh()
 
                         Case "encfolder"
                             ENC.EncryptTheFolder(Tuhins(0))
-                            Dim objbin As New System.IO.DirectoryInfo(Tuhins(0))
-                            AddEncFolder(objbin.Name, Tuhins(0))
+                            Dim TargetFolder As New System.IO.DirectoryInfo(Tuhins(0))
+                            AddEncFolder(TargetFolder.Name, Tuhins(0))
                             DoRefresh()
 
                         Case "decfolder"
                             If ENC.DecryptTheFolder(Tuhins(0)) Then
-                                Dim objbin As New System.IO.DirectoryInfo(Tuhins(0))
-                                RemoveEncFolder(objbin.Name, Tuhins(0), ArrFSW)
+                                Dim TargetFolder As New System.IO.DirectoryInfo(Tuhins(0))
+                                RemoveEncFolder(TargetFolder.Name, Tuhins(0), ArrFSW)
                             End If
                             DoRefresh()
 
