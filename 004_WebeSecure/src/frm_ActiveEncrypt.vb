@@ -5,7 +5,7 @@
 Public Class frm_ActiveEncrypt
     Private FilePath As String = ""
 
-    Public Sub GetFileName(ByVal FileName As String)
+    Public Sub SetFileName(ByVal FileName As String)
         FilePath = FileName
         lbl_FileName.Text = IO.Path.GetFileName(FileName.Replace("\", "/"))
     End Sub

@@ -174,7 +174,7 @@ Module mdl_Global
                     If ENC.DecryptTheFile(Tuhins(0), False) = True Then
                         DecryptedFilePath = Left(Tuhins(0), Tuhins(0).Length - 4)
                         Dim Frm As New frm_ActiveEncrypt
-                        Frm.GetFileName(DecryptedFilePath)
+                        Frm.SetFileName(DecryptedFilePath)
                         Frm.ShowDialog()
                     End If
                     SecureLOG.DeleteFromOpenLog(Tuhins(0))
