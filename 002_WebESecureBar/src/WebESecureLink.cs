@@ -254,7 +254,6 @@ namespace WebESecureBar
 
         public static bool IsCurrenTokenExcludedThisURL(String thisURL)
         {
-            bool ret = false;
             string currEntry = "";
             thisURL = thisURL.ToLower();
 
@@ -277,7 +276,7 @@ namespace WebESecureBar
                     if (node.InnerText.Length > 0 && thisURL.IndexOf(node.InnerText.ToLower()) >= 0)
                         return true;
             }
-            return ret;
+            return false;
         }
 
         /// <summary>
@@ -392,9 +391,9 @@ namespace WebESecureBar
         {
             ET.GetTokenInfo(Slot_No);
             XmlDocument _xmldoc = new XmlDocument();
-            int result = 0;
+            int rIndex = 0;
 
-            int MaxRowNo = GetMaxRowNoInToken(ref _xmldoc, ref result);
+            GetMaxRowNoInToken(ref _xmldoc, ref rIndex);
 
             return _xmldoc.SelectSingleNode("Token" + TokenSerial + "").InnerXml;
         }
@@ -402,7 +401,7 @@ namespace WebESecureBar
         public static string GetWebESecureLoginDataXML()
         {
             ET.GetTokenInfo(Slot_No);
-            int MaxRowNo = GetMaxRowNo();
+            GetMaxRowNo();
             createTokenSiteLoginFolders();
             XmlDocument _xmldoc = new XmlDocument();
             _xmldoc.LoadXml(RegToken.CODEC.EncRead(webEsecurePath + "\\Meta\\Data\\" + TokenSerial, TokenSerial));
@@ -417,11 +416,9 @@ namespace WebESecureBar
             ET.GetTokenInfo(Slot_No);
             XmlDocument XDoc = new XmlDocument();
             int rIndex = 0;
-            int count = 0;
             int publicObjectCounts = 0;
             bool readKeyExists = false;
             string XML;
-            XmlNodeList nodeList;
             XML = "<Token" + TokenSerial + "></Token" + TokenSerial + ">";
             publicObjectCounts = ET.GetPublicObjectCount();
             for (int i = 0; i <= publicObjectCounts - 1; i++)
@@ -441,11 +438,6 @@ namespace WebESecureBar
                 try
                 {
                     XDoc.LoadXml(RegToken.CODEC.DecryptString(XML, TokenSerial));
-                    nodeList = XDoc.SelectNodes("Token" + TokenSerial + "/Login");
-                    for (int i = 0; i <= nodeList.Count - 1; i++)
-                    {
-                        count++;
-                    }
                 }
                 catch
                 {
@@ -552,7 +544,7 @@ namespace WebESecureBar
             return maxNum + 1;
         }
 
-        public string getTokenRegID()
+        public string getWEBeSECUREpath()
         {
             string s_key_webEsecurepath = "";
             Microsoft.Win32.RegistryKey hkey_webEsecurepath = Microsoft.Win32.Registry.CurrentUser.OpenSubKey("WEB-e-SECURE", false);
