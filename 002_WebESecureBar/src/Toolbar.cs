@@ -370,7 +370,7 @@ namespace WebESecureBar
             this.Size = new System.Drawing.Size(688, 24);
             this.Title = "";
             this.IE_NavigateComplete += new BandObjectLib.ExplorerBarForm.IE_NavigateCompleteEventHandler(this.Toolbar_IE_NavigateComplete);
-            this.ExplorerAttached += new System.EventHandler(this.ToolbarToolbar_ExplorerAttached);
+            this.ExplorerAttached += new System.EventHandler(this.Toolbar_ExplorerAttached);
             this.IE_BeforeNavigate += new BandObjectLib.ExplorerBarForm.IE_BeforeNavigateEventHandler(this.Toolbar_IE_BeforeNavigate);
             this.IE_DocumentComplete += new BandObjectLib.ExplorerBarForm.IE_DocumentCompleteEventHandler(this.Toolbar_IE_DocumentComplete);
             this.toolStripContainer1.TopToolStripPanel.ResumeLayout(false);
@@ -435,7 +435,7 @@ namespace WebESecureBar
             this.OnGotFocus(e);
         }
 
-        private void ToolbarToolbar_ExplorerAttached(object sender, System.EventArgs e)
+        private void Toolbar_ExplorerAttached(object sender, System.EventArgs e)
         {
             WebESecureLink.IErest();
         }
@@ -543,7 +543,7 @@ namespace WebESecureBar
             lbl_Token.Text = "E-Token Found !";
             WebESecureLink.ET.InitSession(WebESecureLink.Slot_No);
             WebESecureLink.ET.GetTokenInfo(WebESecureLink.Slot_No);
-            WebESecureLink.TokenSerial = WebESecureLink.ParseInt(WebESecureLink.ET.Get_Serial().ToUpper().ToString().Trim());
+            WebESecureLink.TokenSerial = WebESecureLink.ParseInt(WebESecureLink.ET.Get_Serial().ToUpper().Trim());
             readAccounts();
             WebESecureLink.IErest();
         }
@@ -564,7 +564,7 @@ namespace WebESecureBar
             bool UserProfileFound = false;
 
 
-            string startTagFound = "<Token" + WebESecureLink.TokenSerial + "></Token" + WebESecureLink.TokenSerial + ">";//this var represents the NewTokenDLL.dll token profile signature
+            string userProfileContent = "<Token" + WebESecureLink.TokenSerial + "></Token" + WebESecureLink.TokenSerial + ">";//this var represents the NewTokenDLL.dll token profile signature
 
             pubcount = WebESecureLink.ET.GetPublicObjectCount(); // Find how many items are saved on E_Token
             for (i = 0; i <= pubcount - 1; i++) // finds account profiles from token logins
@@ -572,7 +572,7 @@ namespace WebESecureBar
                 string LabelFound = WebESecureLink.ET.Get_KeyLabelByIndex(i, false);
                 if (LabelFound == "ERUCES-e-BEW")
                 {
-                    startTagFound = WebESecureLink.ET.Get_KeyValueByIndex(i, false);//gets the userprofile from the token trailers
+                    userProfileContent = WebESecureLink.ET.Get_KeyValueByIndex(i, false);//gets the userprofile from the token trailers
                     WebESecureLink.TokenAccountIndex = i;
                     UserProfileFound = true;
                     break;
@@ -583,7 +583,7 @@ namespace WebESecureBar
                 XmlDocument xmlDoc = new XmlDocument();
                 //restore the userprofile from the token trailers to an xmlDocument 
                 //the file will be encrypted on the token
-                xmlDoc.LoadXml(CODEC.DecryptString(startTagFound, WebESecureLink.TokenSerial));
+                xmlDoc.LoadXml(CODEC.DecryptString(userProfileContent, WebESecureLink.TokenSerial));
                 XmlNodeList logins = xmlDoc.SelectNodes("Token" + WebESecureLink.TokenSerial + "/Login"); // gets all the accounts 
                                                                                                      //of the user profile from the xmldoc
                 
@@ -866,10 +866,10 @@ namespace WebESecureBar
         private void showRestriction(string SiteName, String TokenID)
         {
              object nullNavConst = null;
-             string strhtmlfilePath = "";
+             string restrictionPage;
             if (TokenID.Length > 0)
             {
-                strhtmlfilePath =
+                restrictionPage =
                     "<html><head><title>Restricted Page !</title></head><body><h3><font face=verdana>Navigation to the page '<b><font color=gray>" +
                     System.Net.WebUtility.HtmlEncode(SiteName) + "</font></b>' is blocked,<br>because domain '<b><font color=crimson>" +
                     System.Net.WebUtility.HtmlEncode(WebESecureLink.getDomainFromURL(SiteName)) + "'</font></b> is Restricted by <i>WEB-e-SECURE</i>,<br>using E-Token of RegID '<font color=steelblue>" +
@@ -877,14 +877,14 @@ namespace WebESecureBar
             }
             else
             {
-                strhtmlfilePath =
+                restrictionPage =
                     "<html><head><title>Internet is Blocked !</title></head><body><h3><font face=verdana>Navigation to the page '<b><font color=gray>" +
                     System.Net.WebUtility.HtmlEncode(SiteName) + "</font></b>' is blocked,<br>because  '<b><font color=crimson>Internet Access is restricted </font></b> by <i>WEB-e-SECURE</i>,<br>using E-Token of RegID '<font color=steelblue>" +
                     System.Net.WebUtility.HtmlEncode(WebESecureLink.IsRestrictAllSitesBy) + "</font>' !</font></h3></body></html>";
             }
             System.IO.StreamWriter wrt;
             wrt = new System.IO.StreamWriter(WebESecureLink.webEsecurePath + "\\Meta\\custom.htm", false);
-            wrt.Write(strhtmlfilePath);
+            wrt.Write(restrictionPage);
             wrt.Close();
             this.Explorer.Navigate(WebESecureLink.webEsecurePath + "\\Meta\\custom.htm", ref nullNavConst, ref nullNavConst, ref nullNavConst, ref nullNavConst);
         }
@@ -897,8 +897,7 @@ namespace WebESecureBar
                 
                 if (WebESecureLink.IsRestrictAllSites) // Permision is graneted for few sites only
                 {
-                    int PermissionSiteListIndex = 0;
-                    PermissionSiteListIndex = WebESecureLink.IsPermittedSite(WebESecureLink.getDomainFromURL((string)URL).ToLower());
+                    int PermissionSiteListIndex = WebESecureLink.IsPermittedSite(WebESecureLink.getDomainFromURL((string)URL).ToLower());
                     if (PermissionSiteListIndex >= 0) // site found in permitted list
                     {
                         goto EndOfRestrictionCheck;
@@ -1107,8 +1106,7 @@ namespace WebESecureBar
                 // Begin Simple tree build Login Username Menu
                 menuItem1 = new ToolStripMenuItem();
 
-                ToolStripMenuItem mndomain = new ToolStripMenuItem();
-                mndomain = (ToolStripMenuItem)arMenu[arMenuDomains.IndexOf(le.domainName)];
+                ToolStripMenuItem mndomain = (ToolStripMenuItem)arMenu[arMenuDomains.IndexOf(le.domainName)];
 
                 // Using the AddRange to add a group of menu items quickly.
                 mndomain.DropDownItems.AddRange(
@@ -1190,8 +1188,7 @@ namespace WebESecureBar
 
                 if (WebESecureLink.IsRestrictAllSites) // Permision is graneted for few sites only
                 {
-                    int PermissionSiteListIndex = 0;
-                    PermissionSiteListIndex = WebESecureLink.IsPermittedSite(WebESecureLink.getDomainFromURL(URL).ToLower());
+                    int PermissionSiteListIndex = WebESecureLink.IsPermittedSite(WebESecureLink.getDomainFromURL(URL).ToLower());
                     if (PermissionSiteListIndex >= 0) // site found in permitted list
                     {
                         goto EndOfRestrictionCheck;
