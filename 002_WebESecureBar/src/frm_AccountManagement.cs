@@ -274,12 +274,12 @@ namespace WebESecureBar
 			// exist the local list stays empty.
 			if(File.Exists(WebESecureLink.webEsecurePath + "\\Meta\\Data\\" + WebESecureLink.TokenSerial + ""))
 			{
-				XmlDocument XMLDOCx=new XmlDocument();
+				XmlDocument xmlDoc=new XmlDocument();
 				// EncRead decrypts the file using the token serial as the key. Its root element is
 				// "Token" plus the serial, so serial 123 gives the XPath "Token123/Login".
-				XMLDOCx.LoadXml(RegToken.CODEC.EncRead(WebESecureLink.webEsecurePath + "\\Meta\\Data\\" + WebESecureLink.TokenSerial,WebESecureLink.TokenSerial));
+				xmlDoc.LoadXml(RegToken.CODEC.EncRead(WebESecureLink.webEsecurePath + "\\Meta\\Data\\" + WebESecureLink.TokenSerial,WebESecureLink.TokenSerial));
 
-				XmlNodeList loginnodes=XMLDOCx.SelectNodes("Token" + WebESecureLink.TokenSerial + "/Login");
+				XmlNodeList loginnodes=xmlDoc.SelectNodes("Token" + WebESecureLink.TokenSerial + "/Login");
 
 				for(i = 0; i<= loginnodes.Count-1;i++)
 				{
@@ -307,10 +307,10 @@ namespace WebESecureBar
 
 		private void loadAccountsEToken()
 		{
-			XmlDocument xmlXDOC=new XmlDocument();
+			XmlDocument xmlDoc=new XmlDocument();
 			int i;
 			bool keyFound = false;
-			string valueTemp = "",keyValue;
+			string keyLabel,keyValue;
 			
 			lvw_Token.Items.Clear();
 
@@ -321,9 +321,9 @@ namespace WebESecureBar
 
 			for(i = 0; i<=count-1;i++)
 			{
-				valueTemp = WebESecureLink.ET.Get_KeyLabelByIndex(i, false);
+				keyLabel = WebESecureLink.ET.Get_KeyLabelByIndex(i, false);
 
-				if(valueTemp == "ERUCES-e-BEW")
+				if(keyLabel == "ERUCES-e-BEW")
 				{
 					keyValue =  WebESecureLink.ET.Get_KeyValueByIndex(i, false);
 					keyFound = true;
@@ -335,9 +335,9 @@ namespace WebESecureBar
 			{
 				// The token object's value is decrypted with DecryptString rather than EncRead,
 				// again keyed by the token serial.
-				xmlXDOC.LoadXml(RegToken.CODEC.DecryptString(keyValue, WebESecureLink.TokenSerial));
+				xmlDoc.LoadXml(RegToken.CODEC.DecryptString(keyValue, WebESecureLink.TokenSerial));
 
-				XmlNodeList loginnodes=xmlXDOC.SelectNodes("Token" + WebESecureLink.TokenSerial + "/Login");
+				XmlNodeList loginnodes=xmlDoc.SelectNodes("Token" + WebESecureLink.TokenSerial + "/Login");
 
 				for(i=0;i<=loginnodes.Count-1;i++)
 				{
@@ -513,47 +513,47 @@ namespace WebESecureBar
 			{
 				if(File.Exists(WebESecureLink.webEsecurePath + "\\Meta\\Data\\" + WebESecureLink.TokenSerial + ""))
 				{
-					XmlDocument XMLDOCx=new XmlDocument();
-					XMLDOCx.LoadXml(RegToken.CODEC.EncRead(WebESecureLink.webEsecurePath + "\\Meta\\Data\\" + WebESecureLink.TokenSerial,WebESecureLink.TokenSerial));
+					XmlDocument xmlDoc=new XmlDocument();
+					xmlDoc.LoadXml(RegToken.CODEC.EncRead(WebESecureLink.webEsecurePath + "\\Meta\\Data\\" + WebESecureLink.TokenSerial,WebESecureLink.TokenSerial));
 
-					XmlNodeList loginnodes=XMLDOCx.SelectNodes("Token" + WebESecureLink.TokenSerial + "/Login");
-					// oldloginnodes[0] is the root element, the parent of every Login node, so
+					XmlNodeList loginnodes=xmlDoc.SelectNodes("Token" + WebESecureLink.TokenSerial + "/Login");
+					// rootnodes[0] is the root element, the parent of every Login node, so
 					// RemoveChild on it detaches the match.
-					XmlNodeList oldloginnodes = XMLDOCx.SelectNodes("Token" + WebESecureLink.TokenSerial);
+					XmlNodeList rootnodes = xmlDoc.SelectNodes("Token" + WebESecureLink.TokenSerial);
 
 					for(i = 0; i<= loginnodes.Count-1;i++)
 					{
 						if(le.Serial == loginnodes.Item(i).SelectSingleNode("Serial").InnerText)
 						{
-							oldloginnodes[0].RemoveChild(loginnodes[i]);
+							rootnodes[0].RemoveChild(loginnodes[i]);
 							break;
 						}
 					}
 
 					// The whole edited document is encrypted again and written back over the same
 					// file.
-					RegToken.CODEC.EncWrite(WebESecureLink.webEsecurePath + "\\Meta\\Data\\" + WebESecureLink.TokenSerial,XMLDOCx.OuterXml, WebESecureLink.TokenSerial);
+					RegToken.CODEC.EncWrite(WebESecureLink.webEsecurePath + "\\Meta\\Data\\" + WebESecureLink.TokenSerial,xmlDoc.OuterXml, WebESecureLink.TokenSerial);
 				}
 			}
 			else
 			{
-				XmlDocument xmlXDOC=new XmlDocument();
+				XmlDocument xmlDoc=new XmlDocument();
 				XmlNodeList loginnodes;
 
-				XmlNodeList oldloginnodes;
+				XmlNodeList rootnodes;
 
 				// Finds the profile object by its label and keeps WebESecureLink.TokenAccountIndex
 				// at it.
-				WebESecureLink.GetMaxRowNoInToken(ref xmlXDOC, ref WebESecureLink.TokenAccountIndex);
+				WebESecureLink.GetMaxRowNoInToken(ref xmlDoc, ref WebESecureLink.TokenAccountIndex);
 
-				loginnodes=xmlXDOC.SelectNodes("Token" + WebESecureLink.TokenSerial + "/Login");
-				oldloginnodes = xmlXDOC.SelectNodes("Token" + WebESecureLink.TokenSerial);
+				loginnodes=xmlDoc.SelectNodes("Token" + WebESecureLink.TokenSerial + "/Login");
+				rootnodes = xmlDoc.SelectNodes("Token" + WebESecureLink.TokenSerial);
 
 				for(i=0;i<=loginnodes.Count-1;i++)
 				{
 					if(le.Serial == loginnodes.Item(i).SelectSingleNode("Serial").InnerText)
 					{
-						oldloginnodes[0].RemoveChild(loginnodes[i]);
+						rootnodes[0].RemoveChild(loginnodes[i]);
 						break;
 					}
 				}
@@ -561,7 +561,7 @@ namespace WebESecureBar
 				// The token holds the whole profile list as one object, so it is deleted and then
 				// created again under the same label with the re-encrypted XML.
 				WebESecureLink.ET.DeleteObjectByIndex(WebESecureLink.TokenAccountIndex, false);
-				WebESecureLink.ET.CreateKey(false,"ERUCES-e-BEW",RegToken.CODEC.EncryptString(xmlXDOC.OuterXml,WebESecureLink.TokenSerial));
+				WebESecureLink.ET.CreateKey(false,"ERUCES-e-BEW",RegToken.CODEC.EncryptString(xmlDoc.OuterXml,WebESecureLink.TokenSerial));
 			}
 		}
 
@@ -678,22 +678,22 @@ namespace WebESecureBar
 					// step is skipped.
 					if(File.Exists(WebESecureLink.webEsecurePath + "\\Meta\\Data\\" + WebESecureLink.TokenSerial + ""))
 					{
-						XmlDocument XMLDOCx=new XmlDocument();
-						XMLDOCx.LoadXml(RegToken.CODEC.EncRead(WebESecureLink.webEsecurePath + "\\Meta\\Data\\" + WebESecureLink.TokenSerial,WebESecureLink.TokenSerial));
+						XmlDocument xmlDoc=new XmlDocument();
+						xmlDoc.LoadXml(RegToken.CODEC.EncRead(WebESecureLink.webEsecurePath + "\\Meta\\Data\\" + WebESecureLink.TokenSerial,WebESecureLink.TokenSerial));
 
-						XmlNodeList loginnodes=XMLDOCx.SelectNodes("Token" + WebESecureLink.TokenSerial + "/Login");
-						XmlNodeList oldloginnodes = XMLDOCx.SelectNodes("Token" + WebESecureLink.TokenSerial);
+						XmlNodeList loginnodes=xmlDoc.SelectNodes("Token" + WebESecureLink.TokenSerial + "/Login");
+						XmlNodeList rootnodes = xmlDoc.SelectNodes("Token" + WebESecureLink.TokenSerial);
 
 						for(i = 0; i<= loginnodes.Count-1;i++)
 						{
 							if(le.Serial == loginnodes.Item(i).SelectSingleNode("Serial").InnerText)
 							{
-								oldloginnodes[0].RemoveChild(loginnodes[i]);
+								rootnodes[0].RemoveChild(loginnodes[i]);
 								break;
 							}
 						}
 
-						RegToken.CODEC.EncWrite(WebESecureLink.webEsecurePath + "\\Meta\\Data\\" + WebESecureLink.TokenSerial,XMLDOCx.OuterXml, WebESecureLink.TokenSerial);
+						RegToken.CODEC.EncWrite(WebESecureLink.webEsecurePath + "\\Meta\\Data\\" + WebESecureLink.TokenSerial,xmlDoc.OuterXml, WebESecureLink.TokenSerial);
 					}
 
 					loadAccountsEToken();
