@@ -281,22 +281,22 @@ namespace WebESecureBar
 					{
 						// loginElement is a struct declared without new, so every field must be
 						// assigned before it is stored; IsInToken false marks a computer profile.
-						WebESecureLink.loginElement x;
-						x.accountName = xmldlist.Item(intIndex).SelectSingleNode("Account").InnerText;
-						x.password = xmldlist.Item(intIndex).SelectSingleNode("Password").InnerText;
-						x.siteUrl = xmldlist.Item(intIndex).SelectSingleNode("Url").InnerText;								
-						x.domainName = xmldlist.Item(intIndex).SelectSingleNode("Domain").InnerText;								
-						x.userName = xmldlist.Item(intIndex).SelectSingleNode("UserName").InnerText;								
-						x.userNameField = xmldlist.Item(intIndex).SelectSingleNode("UserNameField").InnerText;
-						x.passwordField = xmldlist.Item(intIndex).SelectSingleNode("PasswordField").InnerText;
-						x.submitField = xmldlist.Item(intIndex).SelectSingleNode("SubmitField").InnerText;
-						x.IsInToken = false;
-						x.Serial = xmldlist.Item(intIndex).SelectSingleNode("Serial").InnerText;						
+						WebESecureLink.loginElement le;
+						le.accountName = xmldlist.Item(intIndex).SelectSingleNode("Account").InnerText;
+						le.password = xmldlist.Item(intIndex).SelectSingleNode("Password").InnerText;
+						le.siteUrl = xmldlist.Item(intIndex).SelectSingleNode("Url").InnerText;								
+						le.domainName = xmldlist.Item(intIndex).SelectSingleNode("Domain").InnerText;								
+						le.userName = xmldlist.Item(intIndex).SelectSingleNode("UserName").InnerText;								
+						le.userNameField = xmldlist.Item(intIndex).SelectSingleNode("UserNameField").InnerText;
+						le.passwordField = xmldlist.Item(intIndex).SelectSingleNode("PasswordField").InnerText;
+						le.submitField = xmldlist.Item(intIndex).SelectSingleNode("SubmitField").InnerText;
+						le.IsInToken = false;
+						le.Serial = xmldlist.Item(intIndex).SelectSingleNode("Serial").InnerText;						
 						
 						ListViewItem item = lvw_System.Items.Add(
 							xmldlist.Item(intIndex).SelectSingleNode("Account").InnerText);
 						// The whole profile travels in Tag, and the login handlers cast it back.
-						item.Tag = x;
+						item.Tag = le;
 					}
 				}
 			}
@@ -319,8 +319,7 @@ namespace WebESecureBar
 
 			XmlNodeList xmldlist;
 
-			string[] s = { "<Token", WebESecureLink.TokenSerial, "></Token", WebESecureLink.TokenSerial, ">" };
-			strvalue = string.Concat(s);
+			strvalue = "<Token" + WebESecureLink.TokenSerial + "></Token" + WebESecureLink.TokenSerial + ">";
 
 			// Public objects are indexed from 0 to count minus 1, so a count of 0 skips the loop.
 			c=WebESecureLink.ET.GetPublicObjectCount();
@@ -348,21 +347,21 @@ namespace WebESecureBar
 					if (WebESecureLink.getDomainFromURL(siteURL) ==
 						xmldlist.Item(i).SelectSingleNode("Domain").InnerText)
 					{										
-						WebESecureLink.loginElement x;
-						x.accountName=xmldlist.Item(i).SelectSingleNode("Account").InnerText;
-						x.password=xmldlist.Item(i).SelectSingleNode("Password").InnerText;    							
-						x.siteUrl=xmldlist.Item(i).SelectSingleNode("Url").InnerText;								    			    							
-						x.domainName=xmldlist.Item(i).SelectSingleNode("Domain").InnerText;								
-						x.userName=xmldlist.Item(i).SelectSingleNode("UserName").InnerText;								
-						x.userNameField=xmldlist.Item(i).SelectSingleNode("UserNameField").InnerText;					
-						x.passwordField=xmldlist.Item(i).SelectSingleNode("PasswordField").InnerText;		
-						x.submitField=xmldlist.Item(i).SelectSingleNode("SubmitField").InnerText;			
+						WebESecureLink.loginElement le;
+						le.accountName=xmldlist.Item(i).SelectSingleNode("Account").InnerText;
+						le.password=xmldlist.Item(i).SelectSingleNode("Password").InnerText;    							
+						le.siteUrl=xmldlist.Item(i).SelectSingleNode("Url").InnerText;								    			    							
+						le.domainName=xmldlist.Item(i).SelectSingleNode("Domain").InnerText;								
+						le.userName=xmldlist.Item(i).SelectSingleNode("UserName").InnerText;								
+						le.userNameField=xmldlist.Item(i).SelectSingleNode("UserNameField").InnerText;					
+						le.passwordField=xmldlist.Item(i).SelectSingleNode("PasswordField").InnerText;		
+						le.submitField=xmldlist.Item(i).SelectSingleNode("SubmitField").InnerText;			
 						// Marks the profile as coming from the token.
-						x.IsInToken =true;
-						x.Serial = xmldlist.Item(i).SelectSingleNode("Serial").InnerText;						
+						le.IsInToken =true;
+						le.Serial = xmldlist.Item(i).SelectSingleNode("Serial").InnerText;						
 
 						ListViewItem item=lvw_Token.Items.Add(xmldlist.Item(i).SelectSingleNode("Account").InnerText);
-						item.Tag=x;
+						item.Tag=le;
 					}									
 				}
 			}
@@ -418,40 +417,40 @@ namespace WebESecureBar
 		/// </summary>
 		private void doLogin(WebESecureLink.loginElement le)
 		{
-			mshtml.IHTMLDocument myDom=(mshtml.IHTMLDocument) Explorer.Document;
-			mshtml.IHTMLElementCollection mshtmlEleColD;
-			mshtml.DispHTMLDocument markupsforms=(mshtml.DispHTMLDocument) myDom;
-			mshtmlEleColD=markupsforms.getElementsByTagName("Input");
+			mshtml.IHTMLDocument iDoc=(mshtml.IHTMLDocument) Explorer.Document;
+			mshtml.IHTMLElementCollection iHTMLInputs;
+			mshtml.DispHTMLDocument htmlDoc=(mshtml.DispHTMLDocument) iDoc;
+			iHTMLInputs=htmlDoc.getElementsByTagName("Input");
 
-			foreach (mshtml.IHTMLInputElement indi in mshtmlEleColD)
+			foreach (mshtml.IHTMLInputElement iHTMLInput in iHTMLInputs)
 			{
-				if (indi.type != "hidden")
+				if (iHTMLInput.type != "hidden")
 				{
-					if (indi.type == "text")
+					if (iHTMLInput.type == "text")
 					{
-						if (indi.name == le.userNameField)
+						if (iHTMLInput.name == le.userNameField)
 						{
-							indi.value = le.userName;
+							iHTMLInput.value = le.userName;
 						}
 					}
 
-					if (indi.type == "password")
+					if (iHTMLInput.type == "password")
 					{
-						if (indi.name == le.passwordField)
+						if (iHTMLInput.name == le.passwordField)
 						{
-							indi.value= le.password;
+							iHTMLInput.value= le.password;
 						}
 					}
 
 
-					if (indi.type == "submit")
+					if (iHTMLInput.type == "submit")
 					{
-						if (indi.name == le.submitField)
+						if (iHTMLInput.name == le.submitField)
 						{
 							// click is exposed on the dispatch interface and not on
 							// IHTMLInputElement, which is why the cast is needed.
-							mshtml.DispHTMLInputElement o=(mshtml.DispHTMLInputElement) indi;
-							o.click();
+							mshtml.DispHTMLInputElement button=(mshtml.DispHTMLInputElement) iHTMLInput;
+							button.click();
 						}
 					}
 				}											
