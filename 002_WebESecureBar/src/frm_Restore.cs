@@ -280,14 +280,14 @@ namespace WebESecureBar
             PBar1.Width = 350;
             // GetTokenInfo for the current slot is called ahead of the memory getters.
             WebESecureLink.ET.GetTokenInfo(WebESecureLink.Slot_No);
-            // PerUse is the free share in whole percent, truncated by integer division: 30720 free
+            // PerFree is the free share in whole percent, truncated by integer division: 30720 free
             // of 102400 total gives 30.
-            int PerUse = (WebESecureLink.ET.Get_PublicFreeMemory() * 100) / WebESecureLink.ET.Get_PublicTotalMemory();
+            int PerFree = (WebESecureLink.ET.Get_PublicFreeMemory() * 100) / WebESecureLink.ET.Get_PublicTotalMemory();
             // Free bytes are shown as whole KB, so 30720 bytes reads "30 KB ( 30% )".
-            lbl_Memory.Text = "Memory Free in E-Token : " + Convert.ToString(WebESecureLink.ET.Get_PublicFreeMemory() / 1024) + " KB ( " + (PerUse).ToString() + "% )" ;
+            lbl_Memory.Text = "Memory Free in E-Token : " + Convert.ToString(WebESecureLink.ET.Get_PublicFreeMemory() / 1024) + " KB ( " + PerFree.ToString() + "% )" ;
             // The used share is scaled to PBar1's width: with 30% free, (100 - 30) * 3.5 = 245
             // pixels of crimson.
-            pBar2.Width = (int)((100 - PerUse) * 3.5);
+            pBar2.Width = (int)((100 - PerFree) * 3.5);
 
         }
 
@@ -296,10 +296,10 @@ namespace WebESecureBar
         /// Returns true when x may be added. It returns false only when some existing Login has the
         /// same Account text and the user answers Yes to skipping it.
         /// </summary>
-        private bool verifyProfile(XmlNodeList XNz, XmlNode x)
+        private bool verifyProfile(XmlNodeList logins, XmlNode x)
         {
             bool ret = true;
-            foreach (XmlNode xt in XNz)
+            foreach (XmlNode xt in logins)
             {
                 // Matching is exact, case-sensitive text equality on Account; a node without
                 // Account throws, which the caller's per-profile handler catches.
@@ -343,41 +343,40 @@ namespace WebESecureBar
                 {
                     return;
                 }
-                bool rMsg = false;
-                // rMsg is set by EncReadVerify; when it stays false the else branch reports a
+                bool verified = false;
+                // verified is set by EncReadVerify; when it stays false the else branch reports a
                 // wrong password and s is not parsed.
-                string s = RegToken.CODEC.EncReadVerify(cdLG.FileName, WebESecureLink.PasswordGiven.Trim(), ref rMsg);
+                string s = RegToken.CODEC.EncReadVerify(cdLG.FileName, WebESecureLink.PasswordGiven.Trim(), ref verified);
 
 
-                if (rMsg)
+                if (verified)
                 {
-                    XmlNodeList XNz; 
+                    XmlNodeList backupLogins; 
                     try
                     {
                         xd1.LoadXml(s);
                         // Only Login children of a TokenBackUp root count; a file decrypted with
                         // another root yields zero nodes and the wrong-file message.
-                        XNz = xd1.SelectNodes("TokenBackUp" + "/Login");
-                        if (XNz.Count > 0)
+                        backupLogins = xd1.SelectNodes("TokenBackUp" + "/Login");
+                        if (backupLogins.Count > 0)
                         {
                             lbl_RestoreStatus.Visible = true;
                             int Cntr = 1;
-                            foreach (XmlNode x in XNz)
+                            foreach (XmlNode x in backupLogins)
                             {
                                 try
                                 {
-                                    lbl_RestoreStatus.Text = "Restoring " + Cntr.ToString() + " of " + XNz.Count.ToString();
+                                    lbl_RestoreStatus.Text = "Restoring " + Cntr.ToString() + " of " + backupLogins.Count.ToString();
                                     // Lets the status label repaint, since the whole loop runs on
                                     // the UI thread.
                                     Application.DoEvents();
                                     WebESecureLink.ET.GetTokenInfo(WebESecureLink.Slot_No);
                                     XmlDocument xd = new XmlDocument();
-                                    int RowNo = 0;
-                                    int MaxRowNo = 0;
-                                    // Loads the token's current store into xd and sets RowNo to
+                                    int tokenIndex = 0;
+                                    // Loads the token's current store into xd and sets tokenIndex to
                                     // the object index it came from. It is called again for every
                                     // profile, after the previous profile's write.
-                                    MaxRowNo = WebESecureLink.GetMaxRowNoInToken(ref xd, ref RowNo);
+                                    int MaxRowNo = WebESecureLink.GetMaxRowNoInToken(ref xd, ref tokenIndex);
 
                                     XmlNodeList xListChild = xd.SelectNodes("Token" + WebESecureLink.TokenSerial + "");
                                     if (verifyProfile(xd.SelectNodes("Token" + WebESecureLink.TokenSerial + "/Login"), x))
@@ -392,10 +391,10 @@ namespace WebESecureBar
                                         // with the new fragment.
                                         xListChild[0].InnerXml = xListChild[0].InnerXml + x.OuterXml; 
                                         Application.DoEvents();
-                                        // The object at RowNo is deleted and then recreated from
+                                        // The object at tokenIndex is deleted and then recreated from
                                         // the whole updated document, encrypted with the token
                                         // serial, so the token always holds one store object.
-                                        WebESecureLink.ET.DeleteObjectByIndex(RowNo, false);
+                                        WebESecureLink.ET.DeleteObjectByIndex(tokenIndex, false);
                                         Application.DoEvents();
                                         WebESecureLink.ET.CreateKey(false, "ERUCES-e-BEW", RegToken.CODEC.EncryptString(xd.OuterXml, WebESecureLink.TokenSerial));
                                         Application.DoEvents();
@@ -458,34 +457,33 @@ namespace WebESecureBar
                 {
                     return;
                 }
-                bool rMsg = false;
-                string s = RegToken.CODEC.EncReadVerify(cdLG.FileName, WebESecureLink.PasswordGiven.Trim(), ref rMsg);
-                if (rMsg)
+                bool verified = false;
+                string s = RegToken.CODEC.EncReadVerify(cdLG.FileName, WebESecureLink.PasswordGiven.Trim(), ref verified);
+                if (verified)
                 {
 
-                    XmlNodeList XNz;
+                    XmlNodeList backupLogins;
                     try
                     {
                         xd1.LoadXml(s);
                         // Only Login children of a WebESecureBackUp root are restored, so a token
                         // backup file gives the wrong-file message here.
-                        XNz = xd1.SelectNodes("WebESecureBackUp" + "/Login");
-                        if (XNz.Count > 0)
+                        backupLogins = xd1.SelectNodes("WebESecureBackUp" + "/Login");
+                        if (backupLogins.Count > 0)
                         {
                             lbl_RestoreStatus1.Visible = true;
                             int Cntr = 1;
-                            foreach (XmlNode x in XNz)
+                            foreach (XmlNode x in backupLogins)
                             {
                                 try
                                 {
-                                    lbl_RestoreStatus1.Text = "Restoring " + Cntr.ToString() + " of " + XNz.Count.ToString();
+                                    lbl_RestoreStatus1.Text = "Restoring " + Cntr.ToString() + " of " + backupLogins.Count.ToString();
                                     Application.DoEvents();
                                     WebESecureLink.ET.GetTokenInfo(WebESecureLink.Slot_No);
-                                    int MaxRowNo = 0;
                                     // The Serial number for the next profile comes from
-                                    // GetMaxRowNo rather than from the token store, and no RowNo
+                                    // GetMaxRowNo rather than from the token store, and no tokenIndex
                                     // is needed because nothing is deleted.
-                                    MaxRowNo = WebESecureLink.GetMaxRowNo();
+                                    int MaxRowNo = WebESecureLink.GetMaxRowNo();
                                     // Runs before the data file is read from
                                     // webEsecurePath\Meta\Data.
                                     WebESecureLink.createTokenSiteLoginFolders();
@@ -573,39 +571,39 @@ namespace WebESecureBar
                 {
                     return;
                 }
-                bool rMsg = false;
-                string s = RegToken.CODEC.EncReadVerify(cdLG.FileName, WebESecureLink.PasswordGiven.Trim(), ref rMsg);
+                bool verified = false;
+                string s = RegToken.CODEC.EncReadVerify(cdLG.FileName, WebESecureLink.PasswordGiven.Trim(), ref verified);
 
 
 
-                if (rMsg)
+                if (verified)
                 {
-                    XmlNodeList XNz;
+                    XmlNodeList backupLogins;
                     try
                     {
                         xd1.LoadXml(s);
-                        XNz = xd1.SelectNodes("TokenBackUp" + "/Login");
-                        if (XNz.Count > 0)
+                        backupLogins = xd1.SelectNodes("TokenBackUp" + "/Login");
+                        if (backupLogins.Count > 0)
                         {
                             // The progress label shows a total count instead of a per-profile
                             // counter.
                             lbl_RestoreStatus.Visible = true;
 
-                            int RowNo = 0;
-                            lbl_RestoreStatus.Text = "Restoring " + XNz.Count.ToString() + " Profiles";
+                            int tokenIndex = 0;
+                            lbl_RestoreStatus.Text = "Restoring " + backupLogins.Count.ToString() + " Profiles";
                             Application.DoEvents();
 
                             WebESecureLink.ET.GetTokenInfo(WebESecureLink.Slot_No);
                             int MaxRowNo;
 
                             XmlDocument xd = new XmlDocument();
-                            // Read once, so RowNo and the starting MaxRowNo apply to the entire
+                            // Read once, so tokenIndex and the starting MaxRowNo apply to the entire
                             // batch.
-                            MaxRowNo = WebESecureLink.GetMaxRowNoInToken(ref xd, ref RowNo);
+                            MaxRowNo = WebESecureLink.GetMaxRowNoInToken(ref xd, ref tokenIndex);
                             XmlNodeList xListChild = xd.SelectNodes("Token" + WebESecureLink.TokenSerial + "");
 
 
-                            foreach (XmlNode x in XNz)
+                            foreach (XmlNode x in backupLogins)
                             {
                                 try
                                 {
@@ -625,7 +623,7 @@ namespace WebESecureBar
                             Application.DoEvents();
                             // One delete and one create replace the store object with the document
                             // holding all appended profiles.
-                            WebESecureLink.ET.DeleteObjectByIndex(RowNo, false);
+                            WebESecureLink.ET.DeleteObjectByIndex(tokenIndex, false);
                             WebESecureLink.ET.CreateKey(false, "ERUCES-e-BEW", RegToken.CODEC.EncryptString(xd.OuterXml, WebESecureLink.TokenSerial));
                             // Memory figures are refreshed once, after the single write.
                             loadFreeMemoryData();
@@ -669,28 +667,27 @@ namespace WebESecureBar
                 {
                     return;
                 }
-                bool rMsg = false;
-                string s = RegToken.CODEC.EncReadVerify(cdLG.FileName, WebESecureLink.PasswordGiven.Trim(), ref rMsg);
+                bool verified = false;
+                string s = RegToken.CODEC.EncReadVerify(cdLG.FileName, WebESecureLink.PasswordGiven.Trim(), ref verified);
 
-                if (rMsg)
+                if (verified)
                 {
 
-                    XmlNodeList XNz;
+                    XmlNodeList backupLogins;
                     try
                     {
                         xd1.LoadXml(s);
-                        XNz = xd1.SelectNodes("WebESecureBackUp" + "/Login");
-                        if (XNz.Count > 0)
+                        backupLogins = xd1.SelectNodes("WebESecureBackUp" + "/Login");
+                        if (backupLogins.Count > 0)
                         {
                             lbl_RestoreStatus1.Visible = true;
-                            lbl_RestoreStatus1.Text = "Restoring " + XNz.Count.ToString() + " Profiles";
+                            lbl_RestoreStatus1.Text = "Restoring " + backupLogins.Count.ToString() + " Profiles";
                             Application.DoEvents();
 
                             WebESecureLink.ET.GetTokenInfo(WebESecureLink.Slot_No);
-                            int MaxRowNo = 0;
                             // Starting Serial for the batch; each appended profile takes the next
                             // number.
-                            MaxRowNo = WebESecureLink.GetMaxRowNo();
+                            int MaxRowNo = WebESecureLink.GetMaxRowNo();
                             WebESecureLink.createTokenSiteLoginFolders();
 
                             XmlDocument xd = new XmlDocument();
@@ -699,7 +696,7 @@ namespace WebESecureBar
                             xd.LoadXml(RegToken.CODEC.EncRead(WebESecureLink.webEsecurePath + "\\Meta\\Data\\" + WebESecureLink.TokenSerial, WebESecureLink.TokenSerial));
 
                             XmlNodeList xd1Child = xd.SelectNodes("Token" + WebESecureLink.TokenSerial + "");
-                            foreach (XmlNode x in XNz)
+                            foreach (XmlNode x in backupLogins)
                             {
                                 try
                                 {
