@@ -378,7 +378,7 @@ namespace WebESecureBar
                                     // profile, after the previous profile's write.
                                     int MaxRowNo = WebESecureLink.GetMaxRowNoInToken(ref xd, ref tokenIndex);
 
-                                    XmlNodeList xListChild = xd.SelectNodes("Token" + WebESecureLink.TokenSerial + "");
+                                    XmlNodeList rootNodes = xd.SelectNodes("Token" + WebESecureLink.TokenSerial + "");
                                     if (verifyProfile(xd.SelectNodes("Token" + WebESecureLink.TokenSerial + "/Login"), x))
                                     {
                                         // The restored profile's Serial is overwritten with
@@ -389,7 +389,7 @@ namespace WebESecureBar
                                         // Appends the profile as the last child of the root Token
                                         // element by re-parsing the root's full inner XML together
                                         // with the new fragment.
-                                        xListChild[0].InnerXml = xListChild[0].InnerXml + x.OuterXml; 
+                                        rootNodes[0].InnerXml = rootNodes[0].InnerXml + x.OuterXml; 
                                         Application.DoEvents();
                                         // The object at tokenIndex is deleted and then recreated from
                                         // the whole updated document, encrypted with the token
@@ -493,13 +493,13 @@ namespace WebESecureBar
                                     // failure here is shown by the per-profile catch, and that
                                     // profile is left out.
                                     xd.LoadXml(RegToken.CODEC.EncRead(WebESecureLink.webEsecurePath + "\\Meta\\Data\\" + WebESecureLink.TokenSerial, WebESecureLink.TokenSerial));
-                                    XmlNodeList xd1Child = xd.SelectNodes("Token" + WebESecureLink.TokenSerial + "");
+                                    XmlNodeList rootNodes = xd.SelectNodes("Token" + WebESecureLink.TokenSerial + "");
 
 
                                     if (verifyProfile(xd.SelectNodes("Token" + WebESecureLink.TokenSerial + "/Login"), x))
                                     {
                                         x.SelectSingleNode("Serial").InnerText = MaxRowNo.ToString();
-                                        xd1Child[0].InnerXml = xd1Child[0].InnerXml + x.OuterXml;
+                                        rootNodes[0].InnerXml = rootNodes[0].InnerXml + x.OuterXml;
                                         Application.DoEvents();
                                         // The whole updated document is written back under the
                                         // same path and key each time a profile is accepted.
@@ -600,7 +600,7 @@ namespace WebESecureBar
                             // Read once, so tokenIndex and the starting MaxRowNo apply to the entire
                             // batch.
                             MaxRowNo = WebESecureLink.GetMaxRowNoInToken(ref xd, ref tokenIndex);
-                            XmlNodeList xListChild = xd.SelectNodes("Token" + WebESecureLink.TokenSerial + "");
+                            XmlNodeList rootNodes = xd.SelectNodes("Token" + WebESecureLink.TokenSerial + "");
 
 
                             foreach (XmlNode x in backupLogins)
@@ -610,7 +610,7 @@ namespace WebESecureBar
                                     // Serials are consecutive from the starting MaxRowNo: with 5
                                     // and three profiles they become 5, 6 and 7.
                                     x.SelectSingleNode("Serial").InnerText = MaxRowNo.ToString();
-                                    xListChild[0].InnerXml = xListChild[0].InnerXml + x.OuterXml; 
+                                    rootNodes[0].InnerXml = rootNodes[0].InnerXml + x.OuterXml; 
                                     // Only advanced after a successful append, so a profile that
                                     // throws (its error is shown) leaves no gap in the numbering.
                                     MaxRowNo++;
@@ -695,7 +695,7 @@ namespace WebESecureBar
                             // handler and reported as a wrong backup file.
                             xd.LoadXml(RegToken.CODEC.EncRead(WebESecureLink.webEsecurePath + "\\Meta\\Data\\" + WebESecureLink.TokenSerial, WebESecureLink.TokenSerial));
 
-                            XmlNodeList xd1Child = xd.SelectNodes("Token" + WebESecureLink.TokenSerial + "");
+                            XmlNodeList rootNodes = xd.SelectNodes("Token" + WebESecureLink.TokenSerial + "");
                             foreach (XmlNode x in backupLogins)
                             {
                                 try
@@ -703,7 +703,7 @@ namespace WebESecureBar
                                     // A profile lacking a Serial element throws, is skipped
                                     // with its error shown, and does not consume a number.
                                     x.SelectSingleNode("Serial").InnerText = MaxRowNo.ToString();
-                                    xd1Child[0].InnerXml = xd1Child[0].InnerXml + x.OuterXml;
+                                    rootNodes[0].InnerXml = rootNodes[0].InnerXml + x.OuterXml;
                                     MaxRowNo++;
                                 }
                                 catch (Exception ex)
