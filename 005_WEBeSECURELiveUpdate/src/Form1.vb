@@ -5,9 +5,8 @@ Imports System.Text
 Imports ICSharpCode.SharpZipLib.Zip
 Imports System.Xml
 Public Class Form1
-    Dim x As Integer = 0
     Dim Success As Boolean = False
-    Dim RN, TN As String
+    Dim RevNo, TokenNo As String
     Dim TL As New  System.Threading.Thread(AddressOf LiveUpdateNow)
     ' The commands write to the form's controls, so the thread hands them to the form's own thread.
     Dim ProcessCommandThread As New Threading.Thread(Sub() Me.BeginInvoke(New MethodInvoker(AddressOf ProcessCommands)))
@@ -79,7 +78,7 @@ Public Class Form1
             If DnStart = True Then
                 PictureBox1.Width = Int(400 * (Glb_Downloaded_Size / Glb_Total_Size))
                 lbl_Percent.Text = Int(100 * (Glb_Downloaded_Size / Glb_Total_Size)) & "% Complete..."
-                Me.Text = Int(100 * (Glb_Downloaded_Size / Glb_Total_Size)) & "% - WEB-e-SECURE Live Update! Rev. No. " & RN & "." & TN
+                Me.Text = Int(100 * (Glb_Downloaded_Size / Glb_Total_Size)) & "% - WEB-e-SECURE Live Update! Rev. No. " & RevNo & "." & TokenNo
             End If
             If Glb_Total_Size = Glb_Downloaded_Size Then
                 Timer1.Enabled = False
@@ -122,9 +121,9 @@ Public Class Form1
             Dim xmlnode1, xmlnode2 As XmlNode
             Dim ind As Integer
             xmldoc.Load(mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml")
-            RN = xmldoc.SelectSingleNode("LiveUpdate/RevNo").InnerText
-            TN = xmldoc.SelectSingleNode("LiveUpdate/Token").InnerText
-            Me.Text = "WEB-e-SECURE Live Update! Rev. No. " & RN & "." & TN
+            RevNo = xmldoc.SelectSingleNode("LiveUpdate/RevNo").InnerText
+            TokenNo = xmldoc.SelectSingleNode("LiveUpdate/Token").InnerText
+            Me.Text = "WEB-e-SECURE Live Update! Rev. No. " & RevNo & "." & TokenNo
             txt_Report.AppendText(vbCrLf & vbCrLf & "Downloading Updates.." & vbCrLf)
             lbl_Caption.Text = "Downloading Updates.."
             CL.DownloadFile(DestinationPath & "/LiveUpdate/WEBeSECURE.zip", mdl_DownloadPath & "/temp/WEBeSECURE.zip")
