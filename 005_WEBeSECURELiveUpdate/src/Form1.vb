@@ -7,12 +7,12 @@ Imports System.Xml
 Public Class Form1
     Dim Success As Boolean = False
     Dim RevNo, TokenNo As String
-    Dim TL As New  System.Threading.Thread(AddressOf LiveUpdateNow)
+    Dim LiveUpdateThread As New  System.Threading.Thread(AddressOf LiveUpdateNow)
     ' The commands write to the form's controls, so the thread hands them to the form's own thread.
     Dim ProcessCommandThread As New Threading.Thread(Sub() Me.BeginInvoke(New MethodInvoker(AddressOf ProcessCommands)))
     Dim Glb_Total_Size As Long = 1
     Dim Glb_Downloaded_Size As Long = 1
-    Dim DnStart As Boolean = False
+    Dim DownloadStarted As Boolean = False
     Public Sub DrawPictureBoxBackGround(ByRef PIC As PictureBox, ByVal Color1 As Color, ByVal Color2 As System.Drawing.Color, ByVal Angle As Integer)
         Dim PicHeight As Integer = CInt(PIC.Height / 2)
         Dim b1 As New Bitmap(PIC.Width, PIC.Height)
@@ -43,10 +43,10 @@ Public Class Form1
             End Try
         End If
         If Glb_Total_Size > 1000 Then
-            Dim ArrProcessName() As Process = Process.GetProcessesByName("IEXPLORE")
-            If ArrProcessName.Length > 0 Then
+            Dim IEProcesses() As Process = Process.GetProcessesByName("IEXPLORE")
+            If IEProcesses.Length > 0 Then
                 MsgBox("Please close all Open Internet Explorer Windows and Folder Windows before continue !", MsgBoxStyle.Information, "WEB-e-SECURE Live Update !")
-                For Each p As Process In ArrProcessName
+                For Each p As Process In IEProcesses
                     p.Kill()
                 Next
             End If
@@ -61,7 +61,7 @@ Public Class Form1
             txt_Report.AppendText(mdl_DownloadPath & vbCrLf & vbCrLf)
             lbl_Caption.Text = mdl_DownloadPath
             ProcessCommandThread.Start()
-            DnStart = True
+            DownloadStarted = True
         Else
             PictureBox1.Visible = False
             PictureBox3.Visible = False
@@ -75,7 +75,7 @@ Public Class Form1
 
     Private Sub Timer1_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         If Success = True Then
-            If DnStart = True Then
+            If DownloadStarted = True Then
                 PictureBox1.Width = Int(400 * (Glb_Downloaded_Size / Glb_Total_Size))
                 lbl_Percent.Text = Int(100 * (Glb_Downloaded_Size / Glb_Total_Size)) & "% Complete..."
                 Me.Text = Int(100 * (Glb_Downloaded_Size / Glb_Total_Size)) & "% - WEB-e-SECURE Live Update! Rev. No. " & RevNo & "." & TokenNo
@@ -98,7 +98,7 @@ Public Class Form1
         lbl_Caption.Text = "Download Complete !!"
         Unzip(mdl_DownloadPath & "/WebeSECURELive.zip", mdl_DownloadPath, "WEBeSECURE.exe")
         ZipUnzip.WebUnZip(mdl_DownloadPath & "/WebeSECURELive.zip", mdl_DownloadPath)
-        TL.Abort()
+        LiveUpdateThread.Abort()
     End Sub
 
     Private Sub ProcessCommands()
@@ -321,7 +321,7 @@ Public Class Form1
 
     Private Sub Tmr_DownFile_Tick(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Tmr_DownFile.Tick
         Glb_Downloaded_Size = GetCurrentFileSize(mdl_DownloadPath & "/temp/WEBeSECURE.zip")
-        If DnStart = True Then
+        If DownloadStarted = True Then
             Label1.Text = Glb_Downloaded_Size & " Bytes Downloaded"
         End If
     End Sub
