@@ -142,7 +142,6 @@ Public Class Form1
                 End If
             Next
 
-            xmlnode = Nothing
             xmlnode = xmldoc.SelectNodes("LiveUpdate/Updates/LocalCopy")
             txt_Report.AppendText(vbCrLf & "Taking BackUp Of Previous Files.." & vbCrLf)
             lbl_Caption.Text = "Taking BackUp Of Previous Files.."
@@ -154,7 +153,7 @@ Public Class Form1
                     lbl_Caption.Text = mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText
                     If Not InProgramFolder(mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText) Then Throw New System.IO.IOException("Outside the program folder")
                     System.IO.File.Copy(mdl_DownloadPath & "\" & xmlnode1.InnerText, mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText, True)
-                Catch Ex As Exception
+                Catch
                 End Try
             Next
 
@@ -177,9 +176,8 @@ Public Class Form1
                 End Try
             Next
             xmlnode = xmldoc.SelectNodes("LiveUpdate/Updates/RegAsm")
-            Dim ReCMD As String = ""
+            Dim WindowsPath As String = System.Environment.GetEnvironmentVariable("windir")
             Dim Kmd As String = ""
-            ReCMD = System.Environment.GetEnvironmentVariable("windir")
             For ind = 0 To xmlnode.Count - 1
                 xmlnode2 = xmlnode.Item(ind).SelectSingleNode("FilePath")
                 xmlnode1 = xmlnode.Item(ind).SelectSingleNode("FileName")
@@ -190,14 +188,13 @@ Public Class Form1
                     Kmd = """" & (mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText).Replace("""", "") & """ /codebase"
                     Kmd = Kmd.Replace("\\", "\")
                     Try
-                        Process.Start(New ProcessStartInfo(ReCMD & "\Microsoft.NET\Framework\v2.0.50727\Regasm.exe", Kmd) With {.WindowStyle = ProcessWindowStyle.Hidden}).WaitForExit()
-                    Catch ex As Exception
+                        Process.Start(New ProcessStartInfo(WindowsPath & "\Microsoft.NET\Framework\v2.0.50727\Regasm.exe", Kmd) With {.WindowStyle = ProcessWindowStyle.Hidden}).WaitForExit()
+                    Catch
                     End Try
                 Catch
                 End Try
             Next
             xmlnode = xmldoc.SelectNodes("LiveUpdate/Updates/RunProcess")
-            Kmd = ""
             For ind = 0 To xmlnode.Count - 1
                 xmlnode1 = xmlnode.Item(ind).SelectSingleNode("Process")
                 If xmlnode1.InnerText.Trim.Length > 0 Then
@@ -220,7 +217,6 @@ Public Class Form1
                 End If
             Next
             xmlnode = xmldoc.SelectNodes("LiveUpdate/Updates/Run")
-            Kmd = ""
             For ind = 0 To xmlnode.Count - 1
                 xmlnode1 = xmlnode.Item(ind).SelectSingleNode("FileName")
                 If xmlnode1.InnerText.Trim.Length > 0 Then
