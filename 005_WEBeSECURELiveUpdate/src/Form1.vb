@@ -275,11 +275,11 @@ Public Class Form1
             Return 0
         ElseIf Not arr(0) Then
             Dim msg As String = CStr(arr(2).Message)
-            Dim i1 As Integer = InStr(CStr(arr(2).message), "(") + 1
-            Dim i2 As Integer = InStr(CStr(arr(2).message), ")")
+            Dim CodeStart As Integer = InStr(msg, "(") + 1
+            Dim CodeEnd As Integer = InStr(msg, ")")
 
-            Dim x As Integer = Mid$(msg, i1, i2 - (InStr(arr(2).message, "(") + 1))
-            Select Case x
+            Dim StatusCode As Integer = Mid$(msg, CodeStart, CodeEnd - CodeStart)
+            Select Case StatusCode
                 Case 400
                     MsgBox("The Server retutned an error 400, Bad Request")
                 Case 401
