@@ -118,7 +118,7 @@ Public Class Form1
         If System.IO.File.Exists(mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml") Then
             Dim xmldoc As New XmlDocument
             Dim xmlnode As XmlNodeList
-            Dim xmlnode1, xmlnode2 As XmlNode
+            Dim FileNode, PathNode As XmlNode
             Dim ind As Integer
             xmldoc.Load(mdl_DownloadPath & "/WEBeSECURELiveUpdate.xml")
             RevNo = xmldoc.SelectSingleNode("LiveUpdate/RevNo").InnerText
@@ -146,13 +146,13 @@ Public Class Form1
             txt_Report.AppendText(vbCrLf & "Taking BackUp Of Previous Files.." & vbCrLf)
             lbl_Caption.Text = "Taking BackUp Of Previous Files.."
             For ind = 0 To xmlnode.Count - 1
-                xmlnode2 = xmlnode.Item(ind).SelectSingleNode("FilePath")
-                xmlnode1 = xmlnode.Item(ind).SelectSingleNode("FileName")
+                PathNode = xmlnode.Item(ind).SelectSingleNode("FilePath")
+                FileNode = xmlnode.Item(ind).SelectSingleNode("FileName")
                 Try
-                    txt_Report.AppendText(vbCrLf & mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText & vbCrLf)
-                    lbl_Caption.Text = mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText
-                    If Not InProgramFolder(mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText) Then Throw New System.IO.IOException("Outside the program folder")
-                    System.IO.File.Copy(mdl_DownloadPath & "\" & xmlnode1.InnerText, mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText, True)
+                    txt_Report.AppendText(vbCrLf & mdl_DownloadPath & "\" & PathNode.InnerText & "\" & FileNode.InnerText & vbCrLf)
+                    lbl_Caption.Text = mdl_DownloadPath & "\" & PathNode.InnerText & "\" & FileNode.InnerText
+                    If Not InProgramFolder(mdl_DownloadPath & "\" & PathNode.InnerText & "\" & FileNode.InnerText) Then Throw New System.IO.IOException("Outside the program folder")
+                    System.IO.File.Copy(mdl_DownloadPath & "\" & FileNode.InnerText, mdl_DownloadPath & "\" & PathNode.InnerText & "\" & FileNode.InnerText, True)
                 Catch
                 End Try
             Next
@@ -161,13 +161,13 @@ Public Class Form1
             lbl_Caption.Text = "Updating Files .. "
             xmlnode = xmldoc.SelectNodes("LiveUpdate/Updates/CopyFiles")
             For ind = 0 To xmlnode.Count - 1
-                xmlnode2 = xmlnode.Item(ind).SelectSingleNode("FilePath")
-                xmlnode1 = xmlnode.Item(ind).SelectSingleNode("FileName")
+                PathNode = xmlnode.Item(ind).SelectSingleNode("FilePath")
+                FileNode = xmlnode.Item(ind).SelectSingleNode("FileName")
                 Try
-                    txt_Report.AppendText(vbCrLf & mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText & vbCrLf)
-                    lbl_Caption.Text = "Updating File  " & mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText
-                    If Not InProgramFolder(mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText) Then Throw New System.IO.IOException("Outside the program folder")
-                    Unzip(mdl_DownloadPath & "\temp\WEBeSECURE.zip", mdl_DownloadPath & "\" & xmlnode2.InnerText, xmlnode1.InnerText)
+                    txt_Report.AppendText(vbCrLf & mdl_DownloadPath & "\" & PathNode.InnerText & "\" & FileNode.InnerText & vbCrLf)
+                    lbl_Caption.Text = "Updating File  " & mdl_DownloadPath & "\" & PathNode.InnerText & "\" & FileNode.InnerText
+                    If Not InProgramFolder(mdl_DownloadPath & "\" & PathNode.InnerText & "\" & FileNode.InnerText) Then Throw New System.IO.IOException("Outside the program folder")
+                    Unzip(mdl_DownloadPath & "\temp\WEBeSECURE.zip", mdl_DownloadPath & "\" & PathNode.InnerText, FileNode.InnerText)
                 Catch
                     ' A file that can't be installed stops the update: nothing more is registered or run, and the program is not started half-updated.
                     txt_Report.AppendText(vbCrLf & "Update Failed !")
@@ -179,13 +179,13 @@ Public Class Form1
             Dim WindowsPath As String = System.Environment.GetEnvironmentVariable("windir")
             Dim Kmd As String = ""
             For ind = 0 To xmlnode.Count - 1
-                xmlnode2 = xmlnode.Item(ind).SelectSingleNode("FilePath")
-                xmlnode1 = xmlnode.Item(ind).SelectSingleNode("FileName")
+                PathNode = xmlnode.Item(ind).SelectSingleNode("FilePath")
+                FileNode = xmlnode.Item(ind).SelectSingleNode("FileName")
                 Try
-                    txt_Report.AppendText(vbCrLf & "Registering " & mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText & vbCrLf)
-                    lbl_Caption.Text = "Registering File  " & mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText
+                    txt_Report.AppendText(vbCrLf & "Registering " & mdl_DownloadPath & "\" & PathNode.InnerText & "\" & FileNode.InnerText & vbCrLf)
+                    lbl_Caption.Text = "Registering File  " & mdl_DownloadPath & "\" & PathNode.InnerText & "\" & FileNode.InnerText
                     ' Regasm is started by itself; the list's folder and file name are only its quoted argument (a file name holds no quote).
-                    Kmd = """" & (mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText).Replace("""", "") & """ /codebase"
+                    Kmd = """" & (mdl_DownloadPath & "\" & PathNode.InnerText & "\" & FileNode.InnerText).Replace("""", "") & """ /codebase"
                     Kmd = Kmd.Replace("\\", "\")
                     Try
                         Process.Start(New ProcessStartInfo(WindowsPath & "\Microsoft.NET\Framework\v2.0.50727\Regasm.exe", Kmd) With {.WindowStyle = ProcessWindowStyle.Hidden}).WaitForExit()
@@ -196,19 +196,19 @@ Public Class Form1
             Next
             xmlnode = xmldoc.SelectNodes("LiveUpdate/Updates/RunProcess")
             For ind = 0 To xmlnode.Count - 1
-                xmlnode1 = xmlnode.Item(ind).SelectSingleNode("Process")
-                If xmlnode1.InnerText.Trim.Length > 0 Then
-                    xmlnode2 = xmlnode.Item(ind).SelectSingleNode("FilePath")
-                    Dim xmlnode3 As XmlNode = xmlnode.Item(ind).SelectSingleNode("FileName")
-                    Dim xmlnode4 As XmlNode = xmlnode.Item(ind).SelectSingleNode("Param")
-                    Kmd = xmlnode1.InnerText & " " & mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode3.InnerText & " " & xmlnode4.InnerText
+                Dim ProcessNode As XmlNode = xmlnode.Item(ind).SelectSingleNode("Process")
+                If ProcessNode.InnerText.Trim.Length > 0 Then
+                    PathNode = xmlnode.Item(ind).SelectSingleNode("FilePath")
+                    FileNode = xmlnode.Item(ind).SelectSingleNode("FileName")
+                    Dim ParamNode As XmlNode = xmlnode.Item(ind).SelectSingleNode("Param")
+                    Kmd = ProcessNode.InnerText & " " & mdl_DownloadPath & "\" & PathNode.InnerText & "\" & FileNode.InnerText & " " & ParamNode.InnerText
                     Kmd = Kmd.Replace("\\", "\")
                     Try
                         txt_Report.AppendText(vbCrLf & "Executing " & Kmd)
                         lbl_Caption.Text = "Executing " & Kmd
                         Dim p As New Process
-                        p.StartInfo.FileName = xmlnode1.InnerText
-                        Kmd = mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode3.InnerText & " " & xmlnode4.InnerText
+                        p.StartInfo.FileName = ProcessNode.InnerText
+                        Kmd = mdl_DownloadPath & "\" & PathNode.InnerText & "\" & FileNode.InnerText & " " & ParamNode.InnerText
                         Kmd = Kmd.Replace("\\", "\")
                         p.StartInfo.Arguments = Kmd
                         p.Start()
@@ -218,20 +218,20 @@ Public Class Form1
             Next
             xmlnode = xmldoc.SelectNodes("LiveUpdate/Updates/Run")
             For ind = 0 To xmlnode.Count - 1
-                xmlnode1 = xmlnode.Item(ind).SelectSingleNode("FileName")
-                If xmlnode1.InnerText.Trim.Length > 0 Then
-                    xmlnode2 = xmlnode.Item(ind).SelectSingleNode("FilePath")
-                    Dim xmlnode3 As XmlNode = xmlnode.Item(ind).SelectSingleNode("Param")
-                    Kmd = mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText & " " & xmlnode3.InnerText
+                FileNode = xmlnode.Item(ind).SelectSingleNode("FileName")
+                If FileNode.InnerText.Trim.Length > 0 Then
+                    PathNode = xmlnode.Item(ind).SelectSingleNode("FilePath")
+                    Dim ParamNode As XmlNode = xmlnode.Item(ind).SelectSingleNode("Param")
+                    Kmd = mdl_DownloadPath & "\" & PathNode.InnerText & "\" & FileNode.InnerText & " " & ParamNode.InnerText
                     Kmd = Kmd.Replace("\\", "\")
                     Try
                         txt_Report.AppendText(vbCrLf & "Executing " & Kmd)
                         lbl_Caption.Text = "Executing " & Kmd
                         Dim p As New Process
-                        Kmd = mdl_DownloadPath & "\" & xmlnode2.InnerText & "\" & xmlnode1.InnerText
+                        Kmd = mdl_DownloadPath & "\" & PathNode.InnerText & "\" & FileNode.InnerText
                         Kmd = Kmd.Replace("\\", "\")
                         p.StartInfo.FileName = Kmd
-                        p.StartInfo.Arguments = xmlnode3.InnerText
+                        p.StartInfo.Arguments = ParamNode.InnerText
                         p.Start()
                     Catch
                     End Try
