@@ -248,12 +248,12 @@ Module mdl_BackUp
                     mdl_ScheduleType_Back = XN.Item(I).SelectSingleNode("Type").InnerXml
                     ' One schedule can list several times, and each matching time gets its own
                     ' ChildPath folder under the date folder.
-                    Dim XNx As Xml.XmlNodeList = XN.Item(I).SelectNodes("Times/TimeVal")
-                    Dim XNz As Xml.XmlNodeList = XN.Item(I).SelectNodes("WeekDays/DayName")
+                    Dim TimeVals As Xml.XmlNodeList = XN.Item(I).SelectNodes("Times/TimeVal")
+                    Dim DayNames As Xml.XmlNodeList = XN.Item(I).SelectNodes("WeekDays/DayName")
 
                     If mdl_ScheduleType_Back = "Daily" Then
-                        For I2 = 0 To XNx.Count - 1
-                            If XNx.Item(I2).InnerXml = lbl_Clock_Text Then
+                        For I2 = 0 To TimeVals.Count - 1
+                            If TimeVals.Item(I2).InnerXml = lbl_Clock_Text Then
 
                                 Try
                                     Dim Folder As String = XN.Item(I).SelectSingleNode("Path").InnerXml.ToLower
@@ -268,7 +268,7 @@ Module mdl_BackUp
                                         ' express", "address book" or "outlook", which selects the
                                         ' matching branch in TakeTemplatesBackup.
                                         Folder = Strings.Right(Folder, Len(Folder) - InStrRev(Folder, "\")).ToLower
-                                        TakeTemplatesBackup(Folder, XNx.Item(I2).InnerXml, XN.Item(I).SelectSingleNode("BackPath").InnerText)
+                                        TakeTemplatesBackup(Folder, TimeVals.Item(I2).InnerXml, XN.Item(I).SelectSingleNode("BackPath").InnerText)
                                         ' After a mail backup the normal copy below is skipped for
                                         ' this time entry; if the check or the mail backup throws,
                                         ' the error is shown and this time entry ends there.
@@ -303,7 +303,7 @@ Module mdl_BackUp
 
                                 ' Time text becomes a folder name, for example "09:30 AM" becomes
                                 ' "09-30-AM".
-                                Dim ChildPath As String = XNx.Item(I2).InnerXml
+                                Dim ChildPath As String = TimeVals.Item(I2).InnerXml
                                 ChildPath = ChildPath.Replace(":", "-")
                                 ChildPath = ChildPath.Replace(" ", "-")
                                 ' The date folder is day-month-year without zero padding, for
@@ -345,10 +345,10 @@ NextDailyTime:
                     ElseIf mdl_ScheduleType_Back = "Weekly" Then
                         ' ThisWeekDay must find today's abbreviated day name among the schedule's
                         ' DayName entries before any time is checked.
-                        If ThisWeekDay(XNz) = True Then
+                        If ThisWeekDay(DayNames) = True Then
 
-                            For I2 = 0 To XNx.Count - 1
-                                If XNx.Item(I2).InnerXml = lbl_Clock_Text Then
+                            For I2 = 0 To TimeVals.Count - 1
+                                If TimeVals.Item(I2).InnerXml = lbl_Clock_Text Then
 
                                     Try
                                         Dim Folder As String = XN.Item(I).SelectSingleNode("Path").InnerXml.ToLower
@@ -356,7 +356,7 @@ NextDailyTime:
                                                 Or IIf(Folder.Length > Path2.Length, IIf(Strings.Right(Folder, Path2.Length) = Path2, True, False), False) _
                                                 Or IIf(Folder.Length > Path3.Length, IIf(Strings.Right(Folder, Path3.Length) = Path3, True, False), False)) = True Then
                                             Folder = Strings.Right(Folder, Len(Folder) - InStrRev(Folder, "\")).ToLower
-                                            TakeTemplatesBackup(Folder, XNx.Item(I2).InnerXml, XN.Item(I).SelectSingleNode("BackPath").InnerText)
+                                            TakeTemplatesBackup(Folder, TimeVals.Item(I2).InnerXml, XN.Item(I).SelectSingleNode("BackPath").InnerText)
                                             GoTo NextWeeklyTime
                                         End If
                                     Catch ex As Exception
@@ -378,7 +378,7 @@ NextDailyTime:
                                         Path = txt_BackUpPath_Text.Trim
                                     End If
 
-                                    Dim ChildPath As String = XNx.Item(I2).InnerXml
+                                    Dim ChildPath As String = TimeVals.Item(I2).InnerXml
                                     ChildPath = ChildPath.Replace(":", "-")
                                     ChildPath = ChildPath.Replace(" ", "-")
 
@@ -403,8 +403,8 @@ NextWeeklyTime:
                         ' OnDay is read with Val, so an empty or missing number gives 0 and never
                         ' matches; 31 matches only in months that have a 31st.
                         If Now.Day = Val(XN.Item(I).SelectSingleNode("OnDay")?.InnerText) Then
-                            For I2 = 0 To XNx.Count - 1
-                                If XNx.Item(I2).InnerXml = lbl_Clock_Text Then
+                            For I2 = 0 To TimeVals.Count - 1
+                                If TimeVals.Item(I2).InnerXml = lbl_Clock_Text Then
 
                                     Try
                                         Dim Folder As String = XN.Item(I).SelectSingleNode("Path").InnerXml.ToLower
@@ -412,7 +412,7 @@ NextWeeklyTime:
                                                 Or IIf(Folder.Length > Path2.Length, IIf(Strings.Right(Folder, Path2.Length) = Path2, True, False), False) _
                                                 Or IIf(Folder.Length > Path3.Length, IIf(Strings.Right(Folder, Path3.Length) = Path3, True, False), False)) = True Then
                                             Folder = Strings.Right(Folder, Len(Folder) - InStrRev(Folder, "\")).ToLower
-                                            TakeTemplatesBackup(Folder, XNx.Item(I2).InnerXml, XN.Item(I).SelectSingleNode("BackPath").InnerText)
+                                            TakeTemplatesBackup(Folder, TimeVals.Item(I2).InnerXml, XN.Item(I).SelectSingleNode("BackPath").InnerText)
                                             GoTo NextMonthlyTime
                                         End If
                                     Catch ex As Exception
@@ -432,7 +432,7 @@ NextWeeklyTime:
                                         Path = txt_BackUpPath_Text.Trim
                                     End If
 
-                                    Dim ChildPath As String = XNx.Item(I2).InnerXml
+                                    Dim ChildPath As String = TimeVals.Item(I2).InnerXml
                                     ChildPath = ChildPath.Replace(":", "-")
                                     ChildPath = ChildPath.Replace(" ", "-")
 
@@ -472,13 +472,13 @@ NextSchedule:
     ''' True when any DayName entry equals today's name in the "ddd" format of the current culture,
     ''' for example "Mon"; the match is exact and case-sensitive.
     ''' </summary>
-    Public Function ThisWeekDay(ByVal XNz As Xml.XmlNodeList) As Boolean
+    Public Function ThisWeekDay(ByVal DayNames As Xml.XmlNodeList) As Boolean
         Dim I As Integer
         Dim Prefix As String = Format(Now, "ddd")
         ThisWeekDay = False
 
-        For I = 0 To XNz.Count - 1
-            If XNz.Item(I).InnerXml = Prefix Then ThisWeekDay = True
+        For I = 0 To DayNames.Count - 1
+            If DayNames.Item(I).InnerXml = Prefix Then ThisWeekDay = True
         Next
 
     End Function
