@@ -157,6 +157,7 @@ Public Class frm_Web_e_Secure
     Private Sub mnu_RegisterToken_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_RegisterToken.Click
         Dim Frm As New frm_Register1
         Frm.ShowDialog()
+        Frm.Dispose()
     End Sub
 
     Private Sub mnu_BackUpLog_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnu_BackUpLog.Click
